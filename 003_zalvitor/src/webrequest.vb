@@ -1,0 +1,29 @@
+Imports System.Net
+
+Public Class webrequest
+
+    ''' <summary>
+    ''' True only for HTTP 200. GetResponse throws for error statuses, and that case, like any other
+    ''' exception, gives False.
+    ''' </summary>
+    Public Function checkHeader(ByVal page As String) As Boolean
+        Dim httpReq As HttpWebRequest
+        Dim httpRes As HttpWebResponse
+        Dim result As Boolean = False
+        Try
+
+            httpReq = HttpWebRequest.Create(page)
+            httpRes = httpReq.GetResponse()
+            httpReq.Abort()
+
+            If httpRes.StatusCode = HttpStatusCode.OK Then
+                result = True
+            End If
+
+        Catch ex As Exception
+            result = False
+        End Try
+        Return result
+    End Function
+
+End Class
