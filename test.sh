@@ -12,10 +12,8 @@ for a in 001_ObroVikIE/ObroVik.IE.Tests/bin/Debug/net48/ObroVik.IE.Tests.dll \
 done
 out=$(mktemp)
 xvfb-run -a mono "$runner" $asms -noappdomain -parallel none 2>&1 | tee "$out"
-total=$(grep -oE 'Total: *[0-9]+' "$out" | tail -1 | grep -oE '[0-9]+')
-failed=$(grep -oE 'Failed: *[0-9]+' "$out" | tail -1 | grep -oE '[0-9]+')
-errors=$(grep -oE 'Errors: *[0-9]+' "$out" | tail -1 | grep -oE '[0-9]+')
-total=${total:-0}; failed=$(( ${failed:-0} + ${errors:-0} ))
+read total failed < <(sed -n '/TEST EXECUTION SUMMARY/,$p' "$out" | grep -E 'Total:' | grep -v 'GRAND' |
+  awk -F'[:,]' '{t+=$2; e+=$4; f+=$6} END {print t+0, e+f+0}')
 [ "$total" -gt 0 ] || failed=$((failed + 1))
 echo "$(( total - ${failed:-0} )) passed, $failed failed"
 [ "$failed" -eq 0 ]

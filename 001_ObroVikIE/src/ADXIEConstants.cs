@@ -40,7 +40,11 @@ namespace ObroVik.IE
 		/// <summary>
 		/// Specifies that the IE command will be placed in the Help menu or ToolBar.
 		/// </summary>
-		cmtShowInHelpMenu = 3
+		cmtShowInHelpMenu = 3,
+		/// <summary>
+		/// Specifies that the IE command will be placed in the context menu.
+		/// </summary>
+		ShowInContextMenu = 4
 	}
 
 	/// <summary>

@@ -283,6 +283,280 @@ namespace ObroVik.IE
 	[ComVisible(false)]
 	public delegate void ADXIEMenuItemClick_EventHandler(Object sender, Object eventObj);
 
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's OnQuit event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIEOnQuit_EventHandler();
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's OnStatusBar event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIEOnStatusBar_EventHandler(Boolean statusBar);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's OnStatusBar event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIEOnStatusBarEventHandler_Internal(Boolean statusBar);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's OnTheaterMode event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIEOnTheaterMode_EventHandler(Boolean theaterMode);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's OnTheaterMode event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIEOnTheaterModeEventHandler_Internal(Boolean theaterMode);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's OnToolBar event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIEOnToolBar_EventHandler(Boolean toolBar);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's OnToolBar event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIEOnToolBarEventHandler_Internal(Boolean toolBar);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's OnVisible event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIEOnVisible_EventHandler(Boolean visible);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's OnVisible event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIEOnVisibleEventHandler_Internal(Boolean visible);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's PrintTemplateInstantiation event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIEPrintTemplateInstantiation_EventHandler(Object pDisp);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's PrintTemplateInstantiation event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIEPrintTemplateInstantiationEventHandler_Internal(Object pDisp);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's PrintTemplateTeardown event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIEPrintTemplateTeardown_EventHandler(Object pDisp);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's PrintTemplateTeardown event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIEPrintTemplateTeardownEventHandler_Internal(Object pDisp);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's PrivacyImpactedStateChange event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIEPrivacyImpactedStateChange_EventHandler(Boolean impacted);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's PrivacyImpactedStateChange event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIEPrivacyImpactedStateChangeEventHandler_Internal(Boolean impacted);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's ProgressChange event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIEProgressChange_EventHandler(Int32 progress, Int32 progressMax);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's ProgressChange event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIEProgressChangeEventHandler_Internal(Int32 progress, Int32 progressMax);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's PropertyChange event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIEPropertyChange_EventHandler(String property);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's PropertyChange event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIEPropertyChangeEventHandler_Internal(String property);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's SetSecureLockIcon event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIESetSecureLockIcon_EventHandler(Int32 secureLockIcon);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's SetSecureLockIcon event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIESetSecureLockIconEventHandler_Internal(Int32 secureLockIcon);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's StatusTextChange event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIEStatusTextChange_EventHandler(String text);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's StatusTextChange event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIEStatusTextChangeEventHandler_Internal(String text);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's TitleChange event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIETitleChange_EventHandler(String text);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's TitleChange event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIETitleChangeEventHandler_Internal(String text);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's WindowClosing event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIEWindowClosing_EventHandler(Boolean isChildWindow, ref Boolean cancel);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's WindowClosing event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIEWindowClosingEventHandler_Internal(Boolean isChildWindow, ref Boolean cancel);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's WindowSetHeight event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIEWindowSetHeight_EventHandler(Int32 height);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's WindowSetHeight event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIEWindowSetHeightEventHandler_Internal(Int32 height);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's WindowSetLeft event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIEWindowSetLeft_EventHandler(Int32 left);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's WindowSetLeft event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIEWindowSetLeftEventHandler_Internal(Int32 left);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's WindowSetResizable event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIEWindowSetResizable_EventHandler(Boolean resizable);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's WindowSetResizable event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIEWindowSetResizableEventHandler_Internal(Boolean resizable);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's WindowSetTop event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIEWindowSetTop_EventHandler(Int32 top);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's WindowSetTop event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIEWindowSetTopEventHandler_Internal(Int32 top);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's WindowSetWidth event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIEWindowSetWidth_EventHandler(Int32 width);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's WindowSetWidth event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIEWindowSetWidthEventHandler_Internal(Int32 width);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's SetPhishingFilterStatus event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIESetPhishingFilterStatus_EventHandler(Int32 phishingFilterStatus);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's SetPhishingFilterStatus event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIESetPhishingFilterStatusEventHandler_Internal(Int32 phishingFilterStatus);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's WindowStateChanged event.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void ADXIEWindowStateChanged_EventHandler(UInt32 dwWindowStateFlags, UInt32 dwValidFlagsMask);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's WindowStateChanged event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIEWindowStateChangedEventHandler_Internal(UInt32 dwWindowStateFlags, UInt32 dwValidFlagsMask);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the browser's UpdatePageStatus event.
+	/// </summary>
+	[ComVisible(false)]
+	internal delegate void ADXIEUpdatePageStatusEventHandler_Internal(Object pDisp, ref object nPage, ref object fDone);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the OnSendMessage event.
+	/// </summary>
+	/// <param name="e">An object that contains event data.</param>
+	[ComVisible(false)]
+	public delegate void ADXIESendMessage_EventHandler(ADXIESendMessageEventArgs e);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the OnTabChanging event.
+	/// </summary>
+	/// <param name="sender">The object where the event handler is attached.</param>
+	[ComVisible(false)]
+	public delegate void ADXIETabChanging_EventHandler(Object sender);
+
+	/// <summary>
+	/// Provides the delegate that is used for handling the OnTabChanged event.
+	/// </summary>
+	/// <param name="sender">The object where the event handler is attached.</param>
+	/// <param name="success">True if the requested tab was activated.</param>
+	[ComVisible(false)]
+	public delegate void ADXIETabChanged_EventHandler(Object sender, Boolean success);
+
 	#endregion Event Handlers
 
 

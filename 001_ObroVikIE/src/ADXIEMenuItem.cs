@@ -21,7 +21,6 @@ namespace ObroVik.IE
         /// from its collection again or free the unmanaged blocks twice.
         /// </summary>
         private bool disposed;
-        private ADXIEMenuItemCollection collection;
         private string caption = string.Empty;
         private bool enabled = true;
         private bool checked_ = false;
@@ -76,8 +75,8 @@ namespace ObroVik.IE
                 // The flag is raised before Remove so that a Remove which disposes the item again
                 // finds it already set and returns at once.
                 this.disposed = true;
-                if (this.collection != null)
-                    this.collection.Remove(this);
+                if (this.Collection != null)
+                    this.Collection.Remove(this);
                 // Releases the unmanaged data block and description string held for the most
                 // recent menu build.
                 FreeCustomData();

@@ -980,7 +980,9 @@ namespace ObroVik.IE
                     cmbByTag.Clear();
                     crlByShortcut.Clear();
 
-                    m_aEventSinkHelpers.Clear();
+                    // The list is null once the last browser-event handler has been removed.
+                    if (m_aEventSinkHelpers != null)
+                        m_aEventSinkHelpers.Clear();
                     if (nativeWindow != null)
                     {
                         nativeWindow.Dispose();
@@ -1000,7 +1002,12 @@ namespace ObroVik.IE
                     if (oldIEServerHookProc != 0)
                     {
                         Win32.UnhookWindowsHookEx(oldIEServerHookProc);
-                        currentWndHook = 0;
+                        oldIEServerHookProc = 0;
+                    }
+                    if (ctxSubClass != null)
+                    {
+                        ctxSubClass.Disconnect();
+                        ctxSubClass = null;
                     }
                     // The GCHandles are freed only after the hooks are removed, so no callback can
                     // arrive through a delegate that has become collectable.
@@ -1011,6 +1018,10 @@ namespace ObroVik.IE
                     if (sendAsyncProcHandle.IsAllocated)
                     {
                         sendAsyncProcHandle.Free();
+                    }
+                    if (ieServerProcHandle.IsAllocated)
+                    {
+                        ieServerProcHandle.Free();
                     }
                     if (htmlEvents != null)
                     {

@@ -20,7 +20,6 @@ namespace ObroVik.IE
         /// its collection twice nor disposes the child items again.
         /// </summary>
         private bool disposed;
-        private ADXIEMenuItemCollection collection;
         private ADXIEMenuItemCollection menuItems;
         private Int16 itemId;
         private String caption = String.Empty;
@@ -64,9 +63,9 @@ namespace ObroVik.IE
 
                 // Detach from the owning collection first, so the parent never keeps a reference
                 // to an item whose children are already disposed.
-                if (collection != null)
+                if (Collection != null)
                 {
-                    collection.Remove(this);
+                    Collection.Remove(this);
                 }
 
                 if (menuItems != null)

@@ -80,7 +80,7 @@ namespace ObroVik.IE
     private bool modifyMenu = false;
     private bool releaseMenu = false;
     private CTXMessageFilterHook msgHook = null;
-    private ADXIEMenuContexts currentContexts = ADXIEMenuContexts.mcNone;
+    private ADXIEMenuContexts currentContexts = ADXIEMenuContexts.mcAll;
     private ADXIEExtendedMenuContexts currentExtendedContexts = ADXIEExtendedMenuContexts.ecNone;
     private uint startId = 0;
     private uint endId = 0;
@@ -1104,7 +1104,7 @@ namespace ObroVik.IE
             // A text selection takes priority, and then the element under the cursor is not
             // examined at all.
             if (Globals.CompareOBDELIXStrings(sel.type, "Text"))
-              this.currentContexts |= ADXIEMenuContexts.mcSelection;
+              this.currentContexts |= ADXIEMenuContexts.mcTextSelection;
             else
             {
               elem = doc.elementFromPoint(pt.x, pt.y);
@@ -1112,201 +1112,201 @@ namespace ObroVik.IE
               // An element exposing several of these interfaces is classed by the earliest test.
               if (elem is IHTMLAnchorElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcLink;
+                this.currentContexts |= ADXIEMenuContexts.mcAnchor;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecAnchor;
               }
               else if (elem is IHTMLAreaElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecArea;
               }
               else if (elem is IHTMLBlockElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecBlock;
               }
               else if (elem is IHTMLBodyElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecBody;
               }
               else if (elem is IHTMLBRElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecBR;
               }
               else if (elem is IHTMLButtonElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecButton;
               }
               else if (elem is IHTMLEmbedElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecEmbed;
               }
               else if (elem is IHTMLFieldSetElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecFieldSet;
               }
               else if (elem is IHTMLFontElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecFont;
               }
               else if (elem is IHTMLFormElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecForm;
               }
               else if (elem is IHTMLFrameElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecFrame;
               }
               else if (elem is IHTMLFrameSetElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecFrameSet;
               }
               else if (elem is IHTMLImgElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcImage;
+                this.currentContexts |= ADXIEMenuContexts.mcImages;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecImage;
               }
               else if (elem is IHTMLInputButtonElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecInputButton;
               }
               else if (elem is IHTMLInputFileElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecInputFile;
               }
               else if (elem is IHTMLInputImage)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcImage;
+                this.currentContexts |= ADXIEMenuContexts.mcImages;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecInputImage;
               }
               else if (elem is IHTMLInputTextElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecInputText;
               }
               else if (elem is IHTMLLabelElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecLabel;
               }
               else if (elem is IHTMLLinkElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcLink;
+                this.currentContexts |= ADXIEMenuContexts.mcAnchor;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecLink;
               }
               else if (elem is IHTMLListElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecList;
               }
               else if (elem is IHTMLMapElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecMap;
               }
               else if (elem is IHTMLMarqueeElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecMarquee;
               }
               else if (elem is IHTMLObjectElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecObject;
               }
               else if (elem is IHTMLOptionElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecOption;
               }
               else if (elem is IHTMLOptionButtonElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecOptionButton;
               }
               else if (elem is IHTMLParaElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecPara;
               }
               else if (elem is IHTMLParamElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecParam;
               }
               else if (elem is IHTMLPhraseElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecPhrase;
               }
               else if (elem is IHTMLScriptElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecScript;
               }
               else if (elem is IHTMLSelectElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecSelect;
               }
               else if (elem is IHTMLStyleElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecStyle;
               }
               else if (elem is IHTMLTable)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcTable;
+                this.currentContexts |= ADXIEMenuContexts.mcTables;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecTable;
               }
               else if (elem is IHTMLTableCaption)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcTable;
+                this.currentContexts |= ADXIEMenuContexts.mcTables;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecTableCaption;
               }
               else if (elem is IHTMLTableCell)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcTable;
+                this.currentContexts |= ADXIEMenuContexts.mcTables;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecTableCell;
               }
               else if (elem is IHTMLTableCol)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcTable;
+                this.currentContexts |= ADXIEMenuContexts.mcTables;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecTableCol;
               }
               else if (elem is IHTMLTableRow)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcTable;
+                this.currentContexts |= ADXIEMenuContexts.mcTables;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecTableRow;
               }
               else if (elem is IHTMLTableSection)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcTable;
+                this.currentContexts |= ADXIEMenuContexts.mcTables;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecTableSection;
               }
               else if (elem is IHTMLTextAreaElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecTextArea;
               }
               else if (elem is IHTMLTitleElement)
               {
-                this.currentContexts |= ADXIEMenuContexts.mcControl;
+                this.currentContexts |= ADXIEMenuContexts.mcControls;
                 this.currentExtendedContexts |= ADXIEExtendedMenuContexts.ecTitle;
               }
               else
-                this.currentContexts |= ADXIEMenuContexts.mcPage;
+                this.currentContexts |= ADXIEMenuContexts.mcDefault;
             }
             // This is reached only when the document was obtained. If an exception is thrown, the
             // catch leaves modifyMenu false and the menu shows no custom items.
@@ -1348,14 +1348,14 @@ namespace ObroVik.IE
             // GetDefaultPosition returns the index of the last separator, so custom items go just
             // above it. When the menu has no separator, they go at the end.
             int position = this.GetDefaultPosition((IntPtr)wParam);
-            if (this.currentContexts != ADXIEMenuContexts.mcNone)
+            if (this.currentContexts != ADXIEMenuContexts.mcAll)
             {
               foreach (ADXIECustomContextMenuCommandItem contextMenuItem in this.module.ContextMenu)
               {
                 // An item is added when its Contexts include every bit of currentContexts, or when
-                // it declares no context at all. With mcAll|mcLink as the current set, an item
+                // it declares no context at all. With mcAll|mcAnchor as the current set, an item
                 // must carry both of those bits.
-                if (((contextMenuItem.Contexts & this.currentContexts) == this.currentContexts) || contextMenuItem.Contexts == ADXIEMenuContexts.mcNone)
+                if (((contextMenuItem.Contexts & this.currentContexts) == this.currentContexts) || contextMenuItem.Contexts == ADXIEMenuContexts.mcAll)
                 {
                   if (contextMenuItem.ExtendedContexts != ADXIEExtendedMenuContexts.ecNone)
                   {
@@ -1382,7 +1382,7 @@ namespace ObroVik.IE
             {
               foreach (ADXIECustomContextMenuCommandItem contextMenuItem in this.module.ContextMenu)
               {
-                if (contextMenuItem.Contexts == ADXIEMenuContexts.mcNone)
+                if (contextMenuItem.Contexts == ADXIEMenuContexts.mcAll)
                 {
                   this.releaseMenu = true;
                   contextMenuItem.DoCreateMenuItem(wParam, position, this.currentContexts, this.currentExtendedContexts, this.menuLocation, this.module.IEVersion, this.isThemed, ref this.endId);
@@ -1543,11 +1543,11 @@ namespace ObroVik.IE
       // are reported, so clicks on the browser's own items are ignored.
       if (this.msgHook.ActivatedItemId != 0 && (this.msgHook.ActivatedItemId >= this.startId && this.msgHook.ActivatedItemId <= this.endId))
       {
-        if (this.currentContexts != ADXIEMenuContexts.mcNone)
+        if (this.currentContexts != ADXIEMenuContexts.mcAll)
         {
           foreach (ADXIECustomContextMenuCommandItem contextMenuItem in this.module.ContextMenu)
           {
-            if (contextMenuItem.Contexts != ADXIEMenuContexts.mcNone)
+            if (contextMenuItem.Contexts != ADXIEMenuContexts.mcAll)
             {
               // Items whose Contexts do not cover every current context bit have their commands
               // cleared. This matches the rule used when the items were added in WM_INITMENUPOPUP.
@@ -1568,10 +1568,10 @@ namespace ObroVik.IE
         else
         {
           // With no current context, only the items bound to some context are cleared. Items with
-          // mcNone keep their commands.
+          // mcAll keep their commands.
           foreach (ADXIECustomContextMenuCommandItem contextMenuItem in this.module.ContextMenu)
           {
-            if (contextMenuItem.Contexts != ADXIEMenuContexts.mcNone)
+            if (contextMenuItem.Contexts != ADXIEMenuContexts.mcAll)
             {
               contextMenuItem.ClearCommands();
             }

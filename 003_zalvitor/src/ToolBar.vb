@@ -985,7 +985,7 @@ Partial Public Class ToolBar
             Dim time As Date
             time = TimeValue(UKTime.Text + ":00")
             time = DateAdd(DateInterval.Minute, 1, time)
-            UKTime.Text = Format(time, "hh:mm")
+            UKTime.Text = Format(time, "HH:mm")
         End If
     End Sub
 

@@ -1,0 +1,185 @@
+using System;
+using System.ComponentModel;
+using System.IO;
+using System.Runtime.InteropServices;
+using Interop.SHDocVw;
+using Microsoft.Win32;
+using mshtml;
+using ObroVik.IE;
+using SHDocVw;
+using Xunit;
+
+namespace ObroVik.IE.Tests
+{
+	public class ModuleTests
+	{
+		/// <summary>A module as an add-on writes one: its components live in the container GetContainer returns.</summary>
+		[Guid("6A1C2E7B-3D4F-4B8A-9C0D-1E2F3A4B5C6D")]
+		public class TestModule : ADXIEModule
+		{
+			private readonly IContainer components = new Container();
+			public readonly ADXIECommandItem Command;
+
+			public TestModule()
+			{
+				Command = new ADXIECommandItem(components);
+				Commands.Add(Command);
+				ToolBars.Add(new ADXIEToolBarItem(components) { ToolBarType = typeof(TestToolBar).FullName });
+				Bars.Add(new ADXIEBarItem(components) { BarType = typeof(TestBar).FullName });
+			}
+
+			public override IContainer GetContainer() => components;
+		}
+
+		[Guid("7B2D3F8C-4E5A-4C9B-8D1E-2F3A4B5C6D7E")]
+		public class TestToolBar { }
+
+		[Guid("8C3E4A9D-5F6B-4DAC-9E2F-3A4B5C6D7E8F")]
+		public class TestBar { }
+
+		public class TestCommands : ADXIEModule.ADXIECommandDispatcher { }
+
+		/// <summary>IE's side of SetSite: the site hands out the browser (IWebBrowserApp) and nothing else.</summary>
+		private class Site : IServiceProviderCOM
+		{
+			private static readonly Guid IID_IWebBrowserApp = new Guid("0002DF05-0000-0000-C000-000000000046");
+			private readonly object browser;
+
+			public Site(object browser) { this.browser = browser; }
+
+			public void QueryService(ref Guid guidService, ref Guid riid, out object ppvObject)
+			{
+				ppvObject = guidService == IID_IWebBrowserApp ? browser : null;
+			}
+		}
+
+		/// <summary>Connects the module to a new stand-in browser and hands it a page to load.</summary>
+		private static WebBrowserClass Open(ADXIEModule module, out string page)
+		{
+			WebBrowserClass browser = new WebBrowserClass();
+			((IObjectWithSite)module).SetSite(new Site(browser));
+			page = Path.Combine(Path.GetTempPath(), "moduletests-" + Guid.NewGuid().ToString("N") + ".html");
+			File.WriteAllText(page, "<html><head><title>T</title></head><body><a href='x.jpg'>x</a></body></html>");
+			return browser;
+		}
+
+		// The handler is added before the module has a site (as VB's Handles does); SetSite advises it.
+		[Fact]
+		public void DocumentCompleteReachesHandlerWithItsUrl()
+		{
+			TestModule module = new TestModule();
+			string url = null;
+			object source = null;
+			module.DocumentComplete += (pDisp, u) => { source = pDisp; url = u; };
+			string page;
+			WebBrowserClass browser = Open(module, out page);
+			try
+			{
+				((WebBrowser)browser).Navigate(page);
+				Assert.Equal(new Uri(page).AbsoluteUri, url);
+				Assert.Same(browser, source);
+				Assert.Same(browser, module.IEObj);
+				Assert.Same(module, ADXIEModule.CurrentInstance[module.ThreadID]);
+			}
+			finally
+			{
+				module.Dispose();
+				File.Delete(page);
+			}
+		}
+
+		[Fact]
+		public void ExecuteCommandReachesOnClickWithTheDocument()
+		{
+			TestModule module = new TestModule();
+			object clicked = null;
+			module.Command.OnClick += (sender, htmlDoc) => clicked = htmlDoc;
+			string page;
+			WebBrowserClass browser = Open(module, out page);
+			try
+			{
+				((WebBrowser)browser).Navigate(page);
+				new TestCommands().ExecuteCommand(((HTMLDocumentClass)browser.Document).parentWindow, 0);
+				Assert.Same(browser.Document, clicked);
+			}
+			finally
+			{
+				module.Dispose();
+				File.Delete(page);
+			}
+		}
+
+		[Fact]
+		public void HandlerExceptionReachesOnError()
+		{
+			TestModule module = new TestModule();
+			InvalidOperationException thrown = new InvalidOperationException("handler failed");
+			Exception reported = null;
+			module.DownloadBegin += () => throw thrown;
+			module.OnError += e => { reported = e.Exception; e.Handled = true; };
+			string page;
+			WebBrowserClass browser = Open(module, out page);
+			try
+			{
+				((WebBrowser)browser).Navigate(page);
+				Assert.IsType<ADXIEExternalException>(reported);
+				Assert.Same(thrown, reported.InnerException);
+			}
+			finally
+			{
+				module.Dispose();
+				File.Delete(page);
+			}
+		}
+
+		// The Cancel a BeforeNavigate2 handler sets goes back to the browser, which then stops.
+		[Fact]
+		public void BeforeNavigate2CancelStopsTheNavigation()
+		{
+			TestModule module = new TestModule();
+			bool completed = false;
+			module.BeforeNavigate2 += e => e.Cancel = true;
+			module.DocumentComplete += (pDisp, u) => completed = true;
+			string page;
+			WebBrowserClass browser = Open(module, out page);
+			try
+			{
+				((WebBrowser)browser).Navigate(page);
+				Assert.False(completed);
+				Assert.Equal(string.Empty, browser.LocationURL);
+			}
+			finally
+			{
+				module.Dispose();
+				File.Delete(page);
+			}
+		}
+
+		// Without a CLSID key under HKCR the entries go below HKCU (Mono's registry here).
+		[Fact]
+		public void RegisterWritesWhatIEAndTheBandsReadAndUnregisterRemovesIt()
+		{
+			string bho = @"Software\Microsoft\Windows\CurrentVersion\Explorer\Browser Helper Objects\" + typeof(TestModule).GUID.ToString("B");
+			string toolbars = @"Software\Microsoft\Internet Explorer\Toolbar";
+			string bar = @"Software\Microsoft\Internet Explorer\Explorer Bars\" + typeof(TestBar).GUID.ToString("B");
+			string toolbarValue = typeof(TestToolBar).GUID.ToString("B");
+			try
+			{
+				ADXIEModule.RegisterIEModuleInternal(typeof(TestModule));
+				Assert.NotNull(Registry.CurrentUser.OpenSubKey(bho));
+				Assert.Equal(typeof(TestModule).FullName, Registry.CurrentUser.OpenSubKey(toolbars).GetValue(toolbarValue));
+				Assert.Equal(typeof(TestModule).FullName, Registry.CurrentUser.OpenSubKey(bar).GetValue(string.Empty));
+
+				ADXIEModule.UnregisterIEModuleInternal(typeof(TestModule));
+				Assert.Null(Registry.CurrentUser.OpenSubKey(bho));
+				Assert.Null(Registry.CurrentUser.OpenSubKey(toolbars).GetValue(toolbarValue));
+				Assert.Null(Registry.CurrentUser.OpenSubKey(bar));
+			}
+			finally
+			{
+				Registry.CurrentUser.DeleteSubKeyTree(bho, false);
+				Registry.CurrentUser.DeleteSubKeyTree(bar, false);
+			}
+		}
+	}
+}

@@ -1,0 +1,6 @@
+''' <summary>
+''' Reachability check of the web service. security.proxySettingsStatus only constructs it.
+''' </summary>
+Public Class ping
+
+End Class
