@@ -92,8 +92,8 @@ namespace ObroVik.IE.Tests
 
 				m.SubItem.Dispose();
 				m.Command.Dispose();
-				Assert.Equal(0, m.Popup.Items.Count);
-				Assert.Equal(0, m.Commands.Count);
+				Assert.Empty(m.Popup.Items);
+				Assert.Empty(m.Commands);
 				Assert.Null(m.SubItem.Collection);
 			}
 		}
@@ -137,6 +137,24 @@ namespace ObroVik.IE.Tests
 		}
 
 		[Fact]
+		public void Toolbar_NavigateErrorOfItsBrowserReachesTheHandler()
+		{
+			using (TestToolbar tb = new TestToolbar())
+			{
+				Site site = new Site();
+				SHDocVw.WebBrowserClass browser = new SHDocVw.WebBrowserClass();
+				site.Browser = browser;
+				((IObjectWithSite)tb).SetSite(site);
+				ADXIENavigateErrorEventArgs error = null;
+				tb.NavigateError += delegate(ADXIENavigateErrorEventArgs e) { error = e; };
+				object missing = Type.Missing;
+				browser.Navigate("file:///nonexistent/page.html", ref missing, ref missing, ref missing, ref missing);
+				Assert.Equal("file:///nonexistent/page.html", error.Url);
+				Assert.NotEqual(0, error.StatusCode);
+			}
+		}
+
+		[Fact]
 		public void Toolbar_KeyboardHookRunsTheShortcutOfThePressedKey()
 		{
 			using (TestToolbar tb = new TestToolbar())
@@ -149,6 +167,22 @@ namespace ObroVik.IE.Tests
 
 				object result = CallInternal(tb, "GetMsgProc1", 0, (IntPtr)Keys.F5, IntPtr.Zero);
 				Assert.Equal(1, result);
+				Assert.Equal(1, actions);
+			}
+		}
+
+		[Fact]
+		public void Module_ProcessKeysRunsTheShortcutOfAPressedKeyOnly()
+		{
+			using (TestModule m = new TestModule())
+			{
+				ADXIEKeyboardShortcut shortcut = new ADXIEKeyboardShortcut(m.Components);
+				shortcut.ShortcutText = "F7";
+				int actions = 0;
+				shortcut.OnAction += delegate { actions++; };
+
+				Assert.Equal(false, CallInternal(m, "ProcessKeys", 0, (IntPtr)Keys.F7, (IntPtr)unchecked((int)0xC0000001)));
+				Assert.Equal(true, CallInternal(m, "ProcessKeys", 0, (IntPtr)Keys.F7, (IntPtr)1));
 				Assert.Equal(1, actions);
 			}
 		}

@@ -221,11 +221,11 @@ namespace ObroVik.IE
 		}
 
 		/// <summary>
-		/// A keyboard hook's key press (not a release or a repeat) that matches a shortcut.
+		/// A keyboard hook's key press (not a release) that matches a shortcut.
 		/// </summary>
 		private int FindShortcut(int nCode, IntPtr wParam, IntPtr lParam)
 		{
-			if (nCode < 0 || (lParam.ToInt64() & 0xC0000000L) != 0)
+			if (nCode < 0 || (lParam.ToInt64() & 0x80000000L) != 0)
 				return -1;
 			return IndexOfShortcut(this.shortcuts, wParam.ToInt32());
 		}
@@ -304,8 +304,18 @@ namespace ObroVik.IE
 
 			public void Dispose()
 			{
-				if (this.Handle != IntPtr.Zero)
+				if (this.Handle == IntPtr.Zero)
+					return;
+				try
+				{
 					this.DestroyHandle();
+				}
+				catch (InvalidCastException)
+				{
+					// Mono's X11 driver takes every window it destroys for a Control's; a plain
+					// NativeWindow can only give its window up there.
+					this.ReleaseHandle();
+				}
 			}
 
 			protected override void WndProc(ref Message m)

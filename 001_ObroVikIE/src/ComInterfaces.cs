@@ -137,14 +137,14 @@ namespace ObroVik.IE
 		public int wParam;
 		public int lParam;
 		public int time;
-		public POINT pt;
+		public System.Drawing.Point pt;
 	}
 
 	/// <summary>
 	/// The Win32 POINT structure.
 	/// </summary>
 	[StructLayout(LayoutKind.Sequential)]
-	public struct POINT
+	internal struct POINT
 	{
 		public int x;
 		public int y;

@@ -35,31 +35,28 @@ namespace ObroVik.IE
 				IComponentChangeService changes = (IComponentChangeService)GetService(typeof(IComponentChangeService));
 				if (changes != null)
 				{
-					changes.ComponentAdded += new ComponentEventHandler(components_Changed);
-					changes.ComponentRemoved += new ComponentEventHandler(components_Changed);
+					changes.ComponentAdded += new ComponentEventHandler(component_Added);
+					changes.ComponentRemoved += new ComponentEventHandler(component_Removed);
 				}
-				FillView();
+				foreach (IComponent component in Component.Site.Container.Components)
+				{
+					if (component != Component)
+					{
+						view.Items.Add(component);
+					}
+				}
 			}
 			return view;
 		}
 
-		private void components_Changed(object sender, ComponentEventArgs e)
+		private void component_Added(object sender, ComponentEventArgs e)
 		{
-			FillView();
+			view.Items.Add(e.Component);
 		}
 
-		private void FillView()
+		private void component_Removed(object sender, ComponentEventArgs e)
 		{
-			view.BeginUpdate();
-			view.Items.Clear();
-			foreach (IComponent component in Component.Site.Container.Components)
-			{
-				if (component != Component)
-				{
-					view.Items.Add(component);
-				}
-			}
-			view.EndUpdate();
+			view.Items.Remove(e.Component);
 		}
 
 		private void view_SelectedIndexChanged(object sender, EventArgs e)
@@ -101,8 +98,8 @@ namespace ObroVik.IE
 				IComponentChangeService changes = (IComponentChangeService)GetService(typeof(IComponentChangeService));
 				if (changes != null)
 				{
-					changes.ComponentAdded -= new ComponentEventHandler(components_Changed);
-					changes.ComponentRemoved -= new ComponentEventHandler(components_Changed);
+					changes.ComponentAdded -= new ComponentEventHandler(component_Added);
+					changes.ComponentRemoved -= new ComponentEventHandler(component_Removed);
 				}
 				view.Dispose();
 				view = null;

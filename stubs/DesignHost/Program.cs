@@ -23,10 +23,10 @@ namespace DesignHost
 
 			// The items a developer drops on the module: a command (icons), a keyboard shortcut
 			// (shortcut text) and a context menu popup (Items).
-			ADXIECommandItem command = (ADXIECommandItem)host.CreateComponent(typeof(ADXIECommandItem));
+			ADXIECommandItem command = (ADXIECommandItem)host.CreateComponent(typeof(ADXIECommandItem), "adxieCommandItem1");
 			module.Commands.Add(command);
-			host.CreateComponent(typeof(ADXIEKeyboardShortcut));
-			module.ContextMenu.Add((ADXIEContextMenuPopupItem)host.CreateComponent(typeof(ADXIEContextMenuPopupItem)));
+			host.CreateComponent(typeof(ADXIEKeyboardShortcut), "adxieKeyboardShortcut1");
+			module.ContextMenu.Add((ADXIEContextMenuPopupItem)host.CreateComponent(typeof(ADXIEContextMenuPopupItem), "adxieContextMenuPopupItem1"));
 
 			PropertyGrid grid = new PropertyGrid();
 			grid.Dock = DockStyle.Fill;

@@ -6,6 +6,7 @@
 // ADXIECommandDispatcher with the page's window object, as IE's script extensions do. Everything runs
 // on the UI thread, as on an IE tab's thread. Usage: IEHost <add-on assembly> [url]
 using System;
+using System.Collections.Generic;
 using System.Drawing;
 using System.Reflection;
 using System.Runtime.InteropServices;
@@ -148,18 +149,21 @@ namespace IEHost
 			HTMLDocumentClass document = (HTMLDocumentClass)browser.Document;
 			address.Text = browser.LocationURL;
 			Text = browser.LocationName + " - IE stand-in";
-			page.Items.Clear();
-			page.Items.Add("Title: " + document.title);
+			List<object> lines = new List<object>();
+			lines.Add("Title: " + document.title);
 			foreach (IHTMLElement link in document.getElementsByTagName("a"))
 			{
 				object href = link.getAttribute("href", 0);
 				if (href != null)
-					page.Items.Add(href.ToString());
+					lines.Add(href.ToString());
 			}
+			page.Items.Clear();
+			page.Items.AddRange(lines.ToArray());
 		}
 
 		public void NavigateError(object pDisp, ref object URL, ref object Frame, ref object StatusCode, ref bool Cancel)
 		{
+			address.Text = URL.ToString();
 			Text = "Cannot display " + URL + " (" + StatusCode + ") - IE stand-in";
 		}
 	}
