@@ -108,11 +108,11 @@ namespace ObroVik.IE
 						// retVal is 1 or -1.
 						titleRes = Marshal.StringToHGlobalUni(tabTitle);
 
-						if(fi != null)
+						if(onTabChanging != null)
 						{
 							try
 							{
-								fi(this);
+								onTabChanging(this);
 							}
 							catch(Exception ex)
 							{
@@ -155,11 +155,11 @@ namespace ObroVik.IE
 
 						titleRes = Marshal.StringToHGlobalUni(tabTitle);
 
-						if(fi != null)
+						if(onTabChanging != null)
 						{
 							try
 							{
-								fi(this);
+								onTabChanging(this);
 							}
 							catch(Exception ex)
 							{
@@ -236,12 +236,12 @@ namespace ObroVik.IE
 							}
 						}
 
-						if(fj != null)
+						if(onTabChanged != null)
 						{
 							try
 							{
 								// The bool passed here is true only when retVal is 1.
-								fj(this, retVal == 1);
+								onTabChanged(this, retVal == 1);
 							}
 							catch(Exception ex)
 							{
@@ -339,11 +339,11 @@ namespace ObroVik.IE
 		{
 			if(nativeWindow != null)
 			{
-				if(fi != null)
+				if(onTabChanging != null)
 				{
 					try
 					{
-						fi(this);
+						onTabChanging(this);
 					}
 					catch(Exception ex)
 					{
@@ -354,11 +354,11 @@ namespace ObroVik.IE
 				Marshal.WriteInt32(new IntPtr(lpSubClassID.ToInt32() + 4), nativeWindow.Handle.ToInt32());
 				Win32.SendMessage(hwndDirectUI, TabFirstMessage, 0,
 					lpSubClassID.ToInt32());
-				if(fj != null)
+				if(onTabChanged != null)
 				{
 					try
 					{
-						fj(this, true);
+						onTabChanged(this, true);
 					}
 					catch(Exception ex)
 					{
@@ -381,11 +381,11 @@ namespace ObroVik.IE
 
 		internal void DoTabLast()
 		{
-			if(fi != null)
+			if(onTabChanging != null)
 			{
 				try
 				{
-					fi(this);
+					onTabChanging(this);
 				}
 				catch(Exception ex)
 				{
@@ -395,11 +395,11 @@ namespace ObroVik.IE
 			// This method does not write the handle slot before sending.
 			Win32.SendMessage(hwndDirectUI, TabLastMessage, 0,
 				lpSubClassID.ToInt32());
-			if(fj != null)
+			if(onTabChanged != null)
 			{
 				try
 				{
-					fj(this, true);
+					onTabChanged(this, true);
 				}
 				catch(Exception ex)
 				{
@@ -615,11 +615,11 @@ namespace ObroVik.IE
 					if(htmlEvents != null)
 						htmlEvents.Disconnect();
 
-					if(ff != null)
+					if(onDisconnect != null)
 					{
 						try
 						{
-							ff(this, EventArgs.Empty);
+							onDisconnect(this, EventArgs.Empty);
 						}
 						catch(Exception ex)
 						{
@@ -853,11 +853,11 @@ namespace ObroVik.IE
 									return true;
 								}), IntPtr.Zero);
 
-								if(this.fe != null)
+								if(this.onConnect != null)
 								{
 									try
 									{
-										this.fe(this, this.currentThread);
+										this.onConnect(this, this.currentThread);
 									}
 									catch(Exception ex)
 									{

@@ -37,9 +37,9 @@ namespace ObroVik.IE
 		internal void DoError(object sender, Exception e)
 		{
 			ADXIEErrorEventArgs eventArgs = new ADXIEErrorEventArgs(e);
-			if (fh != null)
+			if (onError != null)
 			{
-				fh(eventArgs);
+				onError(eventArgs);
 			}
 			if (!eventArgs.Handled)
 			{
@@ -633,14 +633,14 @@ namespace ObroVik.IE
 						owner.DoContextMenuClick((uint)m.WParam.ToInt32(), m.LParam.ToInt32());
 						break;
 					case Win32.WM_ADXSELTAB:
-						owner.Raise(owner.fl, owner, EventArgs.Empty);
+						owner.Raise(owner.extraHandler2, owner, EventArgs.Empty);
 						break;
 					case Win32.WM_ADXCLOSETAB:
-						owner.Raise(owner.fn, owner, EventArgs.Empty);
+						owner.Raise(owner.extraHandler4, owner, EventArgs.Empty);
 						break;
 					default:
 						if (m.Msg >= WM_USER)
-							owner.Raise(owner.fg, new ADXIESendMessageEventArgs(m.Msg, m.WParam, m.LParam));
+							owner.Raise(owner.onSendMessage, new ADXIESendMessageEventArgs(m.Msg, m.WParam, m.LParam));
 						base.WndProc(ref m);
 						break;
 				}
@@ -775,31 +775,18 @@ namespace ObroVik.IE
 					}
 				}
 			}
-			Keys modifiers = Control.ModifierKeys;
-			string prefix = ((modifiers & Keys.Control) != 0 ? "CTRL+" : string.Empty) +
-				((modifiers & Keys.Shift) != 0 ? "SHIFT+" : string.Empty) +
-				((modifiers & Keys.Alt) != 0 ? "ALT+" : string.Empty);
-			Keys key = (Keys)(wParam.ToInt32() & 0xFFFF);
-			// A key value can have several names (Prior and PageUp); any of them may be used.
-			foreach (string name in Enum.GetNames(typeof(Keys)))
+			int index = ADXIEUserControl.IndexOfShortcut(crlByShortcut, wParam.ToInt32() & 0xFFFF);
+			if (index < 0)
+				return false;
+			try
 			{
-				if ((Keys)Enum.Parse(typeof(Keys), name) != key)
-					continue;
-				ADXIEKeyboardShortcut shortcut = crlByShortcut[prefix + Globals.ToUpperOBDELIXString(name)] as ADXIEKeyboardShortcut;
-				if (shortcut != null && shortcut.Enabled)
-				{
-					try
-					{
-						shortcut.DoAction();
-					}
-					catch (Exception ex)
-					{
-						DoError(this, ADXIEExternalException.Wrap(ex));
-					}
-					return true;
-				}
+				((ADXIEKeyboardShortcut)crlByShortcut.GetByIndex(index)).DoAction();
 			}
-			return false;
+			catch (Exception ex)
+			{
+				DoError(this, ADXIEExternalException.Wrap(ex));
+			}
+			return true;
 		}
 
 		/// <summary>

@@ -200,14 +200,14 @@ namespace ObroVik.IE
 				{
 					// Module-level events are stored only in their backing delegates; no browser
 					// event is hooked for them.
-					fe += value;
+					onConnect += value;
 				}
 			}
 			remove
 			{
 				lock(this)
 				{
-					fe -= value;
+					onConnect -= value;
 				}
 			}
 		}
@@ -219,14 +219,14 @@ namespace ObroVik.IE
 			{
 				lock(this)
 				{
-					ff += value;
+					onDisconnect += value;
 				}
 			}
 			remove
 			{
 				lock(this)
 				{
-					ff -= value;
+					onDisconnect -= value;
 				}
 			}
 		}
@@ -239,14 +239,14 @@ namespace ObroVik.IE
 			{
 				lock(this)
 				{
-					fg += value;
+					onSendMessage += value;
 				}
 			}
 			remove
 			{
 				lock(this)
 				{
-					fg -= value;
+					onSendMessage -= value;
 				}
 			}
 		}
@@ -259,14 +259,14 @@ namespace ObroVik.IE
 			{
 				lock(this)
 				{
-					fh += value;
+					onError += value;
 				}
 			}
 			remove
 			{
 				lock(this)
 				{
-					fh -= value;
+					onError -= value;
 				}
 			}
 		}
@@ -278,14 +278,14 @@ namespace ObroVik.IE
 			{
 				lock(this)
 				{
-					fi += value;
+					onTabChanging += value;
 				}
 			}
 			remove
 			{
 				lock(this)
 				{
-					fi -= value;
+					onTabChanging -= value;
 				}
 			}
 		}
@@ -297,14 +297,14 @@ namespace ObroVik.IE
 			{
 				lock(this)
 				{
-					fj += value;
+					onTabChanged += value;
 				}
 			}
 			remove
 			{
 				lock(this)
 				{
-					fj -= value;
+					onTabChanged -= value;
 				}
 			}
 		}
@@ -316,14 +316,14 @@ namespace ObroVik.IE
 			{
 				lock(this)
 				{
-					fk += value;
+					extraHandler1 += value;
 				}
 			}
 			remove
 			{
 				lock(this)
 				{
-					fk -= value;
+					extraHandler1 -= value;
 				}
 			}
 		}
@@ -335,14 +335,14 @@ namespace ObroVik.IE
 			{
 				lock(this)
 				{
-					fl += value;
+					extraHandler2 += value;
 				}
 			}
 			remove
 			{
 				lock(this)
 				{
-					fl -= value;
+					extraHandler2 -= value;
 				}
 			}
 		}
@@ -354,14 +354,14 @@ namespace ObroVik.IE
 			{
 				lock(this)
 				{
-					fm += value;
+					extraHandler3 += value;
 				}
 			}
 			remove
 			{
 				lock(this)
 				{
-					fm -= value;
+					extraHandler3 -= value;
 				}
 			}
 		}
@@ -373,14 +373,14 @@ namespace ObroVik.IE
 			{
 				lock(this)
 				{
-					fn += value;
+					extraHandler4 += value;
 				}
 			}
 			remove
 			{
 				lock(this)
 				{
-					fn -= value;
+					extraHandler4 -= value;
 				}
 			}
 		}

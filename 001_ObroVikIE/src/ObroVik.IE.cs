@@ -708,16 +708,16 @@ namespace ObroVik.IE
         private ContextMenuSubClass ctxSubClass;
         internal MainMenuSubClass mainMenuSubClass;
 
-        private ADXIEConnect_EventHandler fe;
-        private EventHandler ff;
-        private ADXIESendMessage_EventHandler fg;
-        private ADXIEError_EventHandler fh;
-        private ADXIETabChanging_EventHandler fi;
-        private ADXIETabChanged_EventHandler fj;
-        private EventHandler fk;
-        private EventHandler fl;
-        private EventHandler fm;
-        private EventHandler fn;
+        private ADXIEConnect_EventHandler onConnect;
+        private EventHandler onDisconnect;
+        private ADXIESendMessage_EventHandler onSendMessage;
+        private ADXIEError_EventHandler onError;
+        private ADXIETabChanging_EventHandler onTabChanging;
+        private ADXIETabChanged_EventHandler onTabChanged;
+        private EventHandler extraHandler1;
+        private EventHandler extraHandler2;
+        private EventHandler extraHandler3;
+        private EventHandler extraHandler4;
 
         private object htmlDocObj = null;
 	}

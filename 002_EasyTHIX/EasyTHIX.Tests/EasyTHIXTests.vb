@@ -20,6 +20,7 @@ Public NotInheritable Class EasyTHIXTests
     Private ReadOnly oldPath As String = Environment.GetEnvironmentVariable("PATH")
     Private ReadOnly browser As New SHDocVw.WebBrowserClass
     Private ReadOnly messages As New List(Of String)
+    Private ReadOnly errors As New List(Of Exception)
     Private cancelWaitForm As Boolean
     Private WithEvents answerTimer As New Windows.Forms.Timer With {.Interval = 20, .Enabled = True}
 
@@ -30,8 +31,11 @@ Public NotInheritable Class EasyTHIXTests
         Process.Start("chmod", "+x """ & folder & "/iexplore""").WaitForExit()
         Environment.SetEnvironmentVariable("PATH", folder & ":" & oldPath)
         Dim ieModule As New EasyTHIX.IEModule()
-        ' The gallery is opened with Process.Start(file), which this Mono cannot do (no xdg-open fallback).
-        AddHandler ieModule.OnError, Sub(e As ADXIEErrorEventArgs) e.Handled = True
+        ' Errors are kept instead of shown: this Mono's Process.Start cannot open the finished gallery.
+        AddHandler ieModule.OnError, Sub(e As ADXIEErrorEventArgs)
+                                         errors.Add(e.Exception)
+                                         e.Handled = True
+                                     End Sub
         DirectCast(ieModule, IObjectWithSite).SetSite(New IEHost.BandSite(browser))
     End Sub
 
@@ -130,6 +134,7 @@ Public NotInheritable Class EasyTHIXTests
         cancelWaitForm = True
         Open("easynews.com", 600)
         RunCommand()
+        Assert.Empty(errors)
         Assert.False(File.Exists(userDir & "/etg1.html"))
     End Sub
 

@@ -17,8 +17,7 @@ Public Class proxy
     ''' Writes back the given setting, which is the user's own one saved before connect.
     ''' </summary>
     Public Sub disconnect(ByVal enable As Integer, ByVal server As String)
-        My.Computer.Registry.SetValue(My.Settings.RegisterInternetExplorerPath, My.Settings.RegisterEnabled, enable)
-        My.Computer.Registry.SetValue(My.Settings.RegisterInternetExplorerPath, My.Settings.RegisterProxy, server)
+        connect(enable, server)
     End Sub
 
 End Class

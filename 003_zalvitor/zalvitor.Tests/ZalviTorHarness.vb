@@ -54,6 +54,7 @@ Public NotInheritable Class ServiceRun
     Public Sub Dispose() Implements IDisposable.Dispose
         server.Kill()
         server.WaitForExit()
+        Directory.Delete(Folder, True)
     End Sub
 End Class
 
@@ -150,6 +151,7 @@ Friend NotInheritable Class ShownToolBar
         Next
         Bar.Dispose()
         ClearRegistry()
+        Directory.Delete(Folder, True)
     End Sub
 
     <DllImport("libX11.so.6")> Private Shared Function XInternAtom(ByVal display As IntPtr, ByVal name As String, ByVal onlyIfExists As Boolean) As IntPtr

@@ -197,7 +197,9 @@ Public Class ZalviTorTests
     <InlineData("ann@example.museum", False)>
     <InlineData("ann.example.com", False)>
     Public Sub IsEmailChecksTheAddressForm(ByVal address As String, ByVal valid As Boolean)
-        Assert.Equal(valid, New zalvitor.ToolBar().isEmail(address))
+        Using bar As New zalvitor.ToolBar()
+            Assert.Equal(valid, bar.isEmail(address))
+        End Using
     End Sub
 
     <Theory>
