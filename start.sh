@@ -10,6 +10,7 @@ case "$1" in
 esac
 host=stubs/IEHost/bin/Debug/net48/IEHost.exe
 [ -f "$host" ] && [ -f "$addon" ] || ./build.sh
+# BROWSER: xdg-open's browser for local pages when the desktop names none.
 export PATH="$PWD/stubs/bin:$PATH" MONO_IOMAP=all IEHOST_ADDON="$PWD/$addon" BROWSER="${BROWSER:-iexplore}"
 # %LOCALAPPDATA%Low as Mono places it.
 mkdir -p "${XDG_DATA_HOME:-$HOME/.local/share}Low"

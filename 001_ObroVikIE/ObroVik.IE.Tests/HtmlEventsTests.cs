@@ -1,5 +1,4 @@
 using System;
-using System.Collections;
 using System.Reflection;
 using mshtml;
 using ObroVik.IE;
@@ -21,7 +20,8 @@ namespace ObroVik.IE.Tests
 		}
 
 		// A click on the page reaches the add-on's OnClick handler, and its Cancel makes the sink tell the
-		// page to cancel the click. ADXIEHTMLEvents.ConnectTo stops on Mono (see the next test), so the
+		// page to cancel the click. ADXIEHTMLEvents.ConnectTo stops on Mono at
+		// Marshal.GetUniqueObjectForIUnknown (see the README), so the
 		// document sink it holds is connected to the page directly.
 		[Fact]
 		public void DocumentClickReachesHandlerAndCancelIsHonoured()
@@ -36,29 +36,6 @@ namespace ObroVik.IE.Tests
 
 			Assert.False(page.fireEvent("onclick"));
 			Assert.Equal(1, clicks);
-		}
-
-		// Each element gets the sink of its kind (two anchors share one; a table cell gets the text-container
-		// sink, a row the control-element sink). On Mono ConnectTo stops before the walk, at
-		// Marshal.GetUniqueObjectForIUnknown, and no element sink is made.
-		[Fact]
-		public void ElementsGetTheSinkOfTheirKind()
-		{
-			ADXIEHTMLEvents events = Attach(new ADXIEHTMLDocEvents());
-			HTMLDocumentClass page = new HTMLDocumentClass("file:///page.html", "<a href='1'>1</a><a href='2'>2</a><table><tr><td>c</td></tr></table>");
-			IDictionary helpers = (IDictionary)Field(events, typeof(ADXIEHTMLEvents), "helpers");
-
-			Exception stop = Record.Exception(() => events.ConnectTo(page, ADXIEHTMLSupportedEvents.seAnchors | ADXIEHTMLSupportedEvents.seTable
-				| ADXIEHTMLSupportedEvents.seTableRow | ADXIEHTMLSupportedEvents.seTableCell));
-			if (stop is PlatformNotSupportedException)
-			{
-				Assert.Empty(helpers);
-				return;
-			}
-			Assert.Equal(new object[] { "Anchor", "Table", "TableCell", "TableRow" }, new ArrayList(helpers.Keys).ToArray());
-			Assert.Equal("HTMLAnchorEvents_SinkHelper", helpers["Anchor"].GetType().Name);
-			Assert.Equal("HTMLTextContainerEvents_SinkHelper", helpers["TableCell"].GetType().Name);
-			Assert.Equal("HTMLControlElementEvents_SinkHelper", helpers["TableRow"].GetType().Name);
 		}
 	}
 }

@@ -18,6 +18,7 @@ Public NotInheritable Class EasyTHIXTests
     Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "easythix-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly userDir As String = folder & "/shareLow"
     Private ReadOnly oldPath As String = Environment.GetEnvironmentVariable("PATH")
+    Private ReadOnly oldDataHome As String = Environment.GetEnvironmentVariable("XDG_DATA_HOME")
     Private ReadOnly browser As New SHDocVw.WebBrowserClass
     Private ReadOnly messages As New List(Of String)
     Private ReadOnly errors As New List(Of Exception)
@@ -156,7 +157,7 @@ Public NotInheritable Class EasyTHIXTests
             form.Close()
         Next
         Environment.SetEnvironmentVariable("PATH", oldPath)
-        Environment.SetEnvironmentVariable("XDG_DATA_HOME", Nothing)
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", oldDataHome)
         Directory.Delete(folder, True)
     End Sub
 

@@ -132,7 +132,8 @@ namespace IEHost
 				if (module.Commands[i].ShowInMenu == shownIn)
 				{
 					int index = i;
-					items.Add(module.Commands[i].Caption, null, delegate { RunCommand(index); });
+					// Run once the menu has closed and let go of the mouse, as IE runs the command's script.
+					items.Add(module.Commands[i].Caption, null, delegate { BeginInvoke((MethodInvoker)delegate { RunCommand(index); }); });
 				}
 		}
 
