@@ -123,6 +123,7 @@ namespace IEHost
 			control.Height = info.ptActual.Y;
 			rebar.Controls.Add(control);
 			rebar.Height += control.Height;
+			ClientSize = new Size(Math.Max(ClientSize.Width, info.ptMinSize.X), ClientSize.Height);
 			band.ShowDW(true);
 		}
 
