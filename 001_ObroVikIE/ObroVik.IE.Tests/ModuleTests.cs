@@ -22,13 +22,15 @@ namespace ObroVik.IE.Tests
 
 			public TestModule()
 			{
-				Command = new ADXIECommandItem(components);
+				Command = new ADXIECommandItem(components) { Caption = "Test", CommandGuid = "{9D4F5B0E-6A7C-4EBD-8F3A-4B5C6D7E8F90}", ActiveIcon = "Icons.TestIcon", InactiveIcon = "Icons.TestIcon" };
 				Commands.Add(Command);
 				ToolBars.Add(new ADXIEToolBarItem(components) { ToolBarType = typeof(TestToolBar).FullName });
 				Bars.Add(new ADXIEBarItem(components) { BarType = typeof(TestBar).FullName });
 			}
 
 			public override IContainer GetContainer() => components;
+
+			public class TestCommands : ADXIEModule.ADXIECommandDispatcher { }
 		}
 
 		[Guid("7B2D3F8C-4E5A-4C9B-8D1E-2F3A4B5C6D7E")]
@@ -36,8 +38,6 @@ namespace ObroVik.IE.Tests
 
 		[Guid("8C3E4A9D-5F6B-4DAC-9E2F-3A4B5C6D7E8F")]
 		public class TestBar { }
-
-		public class TestCommands : ADXIEModule.ADXIECommandDispatcher { }
 
 		/// <summary>IE's side of SetSite: the site hands out the browser (IWebBrowserApp) and nothing else.</summary>
 		private class Site : IServiceProviderCOM
@@ -99,7 +99,7 @@ namespace ObroVik.IE.Tests
 			try
 			{
 				((WebBrowser)browser).Navigate(page);
-				new TestCommands().ExecuteCommand(((HTMLDocumentClass)browser.Document).parentWindow, 0);
+				new TestModule.TestCommands().ExecuteCommand(((HTMLDocumentClass)browser.Document).parentWindow, 0);
 				Assert.Same(browser.Document, clicked);
 			}
 			finally
@@ -163,22 +163,33 @@ namespace ObroVik.IE.Tests
 			string toolbars = @"Software\Microsoft\Internet Explorer\Toolbar";
 			string bar = @"Software\Microsoft\Internet Explorer\Explorer Bars\" + typeof(TestBar).GUID.ToString("B");
 			string toolbarValue = typeof(TestToolBar).GUID.ToString("B");
+			string command = @"Software\Microsoft\Internet Explorer\Extensions\{9D4F5B0E-6A7C-4EBD-8F3A-4B5C6D7E8F90}";
 			try
 			{
 				ADXIEModule.RegisterIEModuleInternal(typeof(TestModule));
 				Assert.NotNull(Registry.CurrentUser.OpenSubKey(bho));
 				Assert.Equal(typeof(TestModule).FullName, Registry.CurrentUser.OpenSubKey(toolbars).GetValue(toolbarValue));
 				Assert.Equal(typeof(TestModule).FullName, Registry.CurrentUser.OpenSubKey(bar).GetValue(string.Empty));
+				// The command: a Tools menu item and a toolbar button whose script runs the module's dispatcher.
+				RegistryKey key = Registry.CurrentUser.OpenSubKey(command);
+				Assert.Equal("{1FBA04EE-3024-11D2-8F1F-0000F87ABD16}", key.GetValue("CLSID"));
+				Assert.Equal("Test", key.GetValue("MenuText"));
+				string script = (string)key.GetValue("Script"), icon = (string)key.GetValue("HotIcon");
+				Assert.Contains("new ActiveXObject(\"" + typeof(TestModule.TestCommands).FullName + "\").ExecuteCommand(external.menuArguments, 0)", File.ReadAllText(script));
+				Assert.Equal(16, new System.Drawing.Icon(icon).Width);
 
 				ADXIEModule.UnregisterIEModuleInternal(typeof(TestModule));
 				Assert.Null(Registry.CurrentUser.OpenSubKey(bho));
 				Assert.Null(Registry.CurrentUser.OpenSubKey(toolbars).GetValue(toolbarValue));
 				Assert.Null(Registry.CurrentUser.OpenSubKey(bar));
+				Assert.Null(Registry.CurrentUser.OpenSubKey(command));
+				Assert.False(File.Exists(script) || File.Exists(icon));
 			}
 			finally
 			{
 				Registry.CurrentUser.DeleteSubKeyTree(bho, false);
 				Registry.CurrentUser.DeleteSubKeyTree(bar, false);
+				Registry.CurrentUser.DeleteSubKeyTree(command, false);
 			}
 		}
 	}

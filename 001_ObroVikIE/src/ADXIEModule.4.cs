@@ -1,8 +1,10 @@
 using System;
 using System.Collections;
 using System.ComponentModel;
+using System.Drawing;
 using System.IO;
 using System.Reflection;
+using System.Resources;
 using System.Runtime.InteropServices;
 using System.Runtime.InteropServices.ComTypes;
 using System.Windows.Forms;
@@ -27,6 +29,12 @@ namespace ObroVik.IE
 		private const string BHOKeyName = @"Software\Microsoft\Windows\CurrentVersion\Explorer\Browser Helper Objects\";
 		private const string ToolbarKeyName = @"SOFTWARE\Microsoft\Internet Explorer\Toolbar";
 		private const string ExplorerBarsKeyName = @"Software\Microsoft\Internet Explorer\Explorer Bars\";
+		private const string ExtensionsKeyName = @"Software\Microsoft\Internet Explorer\Extensions\";
+		private const string MenuExtKeyName = @"Software\Microsoft\Internet Explorer\MenuExt\";
+		/// <summary>
+		/// The CLSID IE gives its toolbar button and menu item extensions.
+		/// </summary>
+		private const string ExtensionClsid = "{1FBA04EE-3024-11D2-8F1F-0000F87ABD16}";
 
 		#region Errors
 
@@ -852,8 +860,9 @@ namespace ObroVik.IE
 		/// Browser Helper Objects key IE loads the module from, and for the module's toolbars and
 		/// explorer bars the values their constructors read back to find the module type: the
 		/// value {toolbar CLSID} of ...\Internet Explorer\Toolbar and the default value of
-		/// ...\Internet Explorer\Explorer Bars\{bar CLSID}. Like the other registration code, each
-		/// entry goes below HKLM when the class is registered under HKCR, else below HKCU.
+		/// ...\Internet Explorer\Explorer Bars\{bar CLSID}; then the command items (RegisterCommands).
+		/// Like the other registration code, each entry goes below HKLM when the class is registered
+		/// under HKCR, else below HKCU.
 		/// </summary>
 		public static void RegisterIEModuleInternal(Type t)
 		{
@@ -871,6 +880,7 @@ namespace ObroVik.IE
 					using (RegistryKey key = RegistrationRoot(bar).CreateSubKey(ExplorerBarsKeyName + bar.GUID.ToString("B")))
 						key.SetValue(string.Empty, t.FullName);
 				}
+				RegisterCommands(t, module);
 			}
 			finally
 			{
@@ -898,6 +908,7 @@ namespace ObroVik.IE
 				}
 				foreach (Type bar in BandTypes(module, false))
 					RegistrationRoot(bar).DeleteSubKeyTree(ExplorerBarsKeyName + bar.GUID.ToString("B"), false);
+				UnregisterCommands(t, module);
 			}
 			finally
 			{
@@ -914,6 +925,124 @@ namespace ObroVik.IE
 			using (OBDELIXRegistry hkcr = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + t.GUID.ToString("B"), false))
 			{
 				return (hkcr.CurrentKey != null ? OBDELIXRegistry.LocalMachine : OBDELIXRegistry.CurrentUser).CurrentKey;
+			}
+		}
+
+		/// <summary>
+		/// Registers each command item as an IE script extension: a page next to the assembly,
+		/// {CommandGuid}.html, whose script hands the page's window and the item's index to
+		/// ExecuteCommand of the add-on's ADXIECommandDispatcher (by its ProgId). The toolbar button
+		/// and the Tools/Help menu item run it from ...\Internet Explorer\Extensions\{CommandGuid},
+		/// the context-menu item from ...\Internet Explorer\MenuExt\{Caption} (on every kind of
+		/// element). The button's icons are written next to the page (SetIcon).
+		/// </summary>
+		private static void RegisterCommands(Type t, ADXIEModule module)
+		{
+			Type dispatcher = CommandDispatcherType(t);
+			RegistryKey root = RegistrationRoot(dispatcher);
+			string folder = Path.GetDirectoryName(t.Assembly.Location);
+			for (int i = 0; i < module.Commands.Count; i++)
+			{
+				ADXIECommandItem cmd = module.Commands[i];
+				bool inMenu = cmd.ShowInMenu == ADXIECommandMenuType.cmtShowInToolsMenu || cmd.ShowInMenu == ADXIECommandMenuType.cmtShowInHelpMenu;
+				bool inContextMenu = cmd.ShowInMenu == ADXIECommandMenuType.ShowInContextMenu && cmd.Caption != string.Empty;
+				if (!cmd.ShowInToolbar && !inMenu && !inContextMenu)
+					continue;
+				string page = Path.Combine(folder, cmd.CommandGuid + ".html");
+				File.WriteAllText(page, string.Format("<html><script type=\"text/javascript\">new ActiveXObject(\"{0}\").ExecuteCommand(external.menuArguments, {1});</script></html>",
+					Marshal.GenerateProgIdForType(dispatcher), i));
+				if (cmd.ShowInToolbar || inMenu)
+				{
+					using (RegistryKey key = root.CreateSubKey(ExtensionsKeyName + cmd.CommandGuid))
+					{
+						key.SetValue("CLSID", ExtensionClsid);
+						key.SetValue("Script", page);
+						if (cmd.ShowInToolbar)
+						{
+							key.SetValue("ButtonText", cmd.Caption);
+							key.SetValue("Default Visible", cmd.DefaultVisible ? "Yes" : "No");
+							SetIcon(key, "Icon", t, folder, cmd.InactiveIcon);
+							SetIcon(key, "HotIcon", t, folder, cmd.ActiveIcon);
+						}
+						if (inMenu)
+						{
+							key.SetValue("MenuText", cmd.Caption);
+							key.SetValue("MenuStatusBar", cmd.HelpText);
+							if (cmd.ShowInMenu == ADXIECommandMenuType.cmtShowInHelpMenu)
+								key.SetValue("MenuCustomize", "help");
+						}
+					}
+				}
+				if (inContextMenu)
+				{
+					using (RegistryKey key = root.CreateSubKey(MenuExtKeyName + cmd.Caption))
+					{
+						key.SetValue(string.Empty, page);
+						// ADXIEMenuContexts mcDefault through mcAnchor.
+						key.SetValue("Contexts", 0x3F);
+					}
+				}
+			}
+		}
+
+		/// <summary>
+		/// Removes the keys and files RegisterCommands wrote.
+		/// </summary>
+		private static void UnregisterCommands(Type t, ADXIEModule module)
+		{
+			RegistryKey root = RegistrationRoot(CommandDispatcherType(t));
+			string folder = Path.GetDirectoryName(t.Assembly.Location);
+			for (int i = 0; i < module.Commands.Count; i++)
+			{
+				ADXIECommandItem cmd = module.Commands[i];
+				root.DeleteSubKeyTree(ExtensionsKeyName + cmd.CommandGuid, false);
+				if (cmd.ShowInMenu == ADXIECommandMenuType.ShowInContextMenu && cmd.Caption != string.Empty)
+					root.DeleteSubKeyTree(MenuExtKeyName + cmd.Caption, false);
+				File.Delete(Path.Combine(folder, cmd.CommandGuid + ".html"));
+				foreach (string icon in new string[] { cmd.ActiveIcon, cmd.InactiveIcon })
+				{
+					if (icon != string.Empty)
+						File.Delete(Path.Combine(folder, icon + ".ico"));
+				}
+			}
+		}
+
+		/// <summary>
+		/// The ADXIECommandDispatcher subclass the add-on nests in its module (IE creates it by its
+		/// ProgId), else the dispatcher itself.
+		/// </summary>
+		private static Type CommandDispatcherType(Type t)
+		{
+			return Array.Find(t.GetNestedTypes(), n => n.IsSubclassOf(typeof(ADXIECommandDispatcher))) ?? typeof(ADXIECommandDispatcher);
+		}
+
+		/// <summary>
+		/// Writes the icon that ActiveIcon or InactiveIcon names, "&lt;resx base&gt;.&lt;key&gt;" as the
+		/// icon editor lists it (e.g. "Icons.SampleIcon1": key SampleIcon1 of the assembly's resource
+		/// ...Icons.resources), as &lt;name&gt;.ico in the folder, and sets the value to its path. An
+		/// image is turned into an icon; a name the resources lack sets nothing.
+		/// </summary>
+		private static void SetIcon(RegistryKey key, string valueName, Type t, string folder, string iconName)
+		{
+			int dot = iconName.LastIndexOf('.');
+			if (dot < 0)
+				return;
+			string resources = "." + iconName.Substring(0, dot) + ".resources";
+			foreach (string name in t.Assembly.GetManifestResourceNames())
+			{
+				if (!("." + name).EndsWith(resources, StringComparison.Ordinal))
+					continue;
+				using (ResourceSet set = new ResourceSet(t.Assembly.GetManifestResourceStream(name)))
+				{
+					object icon = set.GetObject(iconName.Substring(dot + 1));
+					if (icon == null)
+						return;
+					string path = Path.Combine(folder, iconName + ".ico");
+					using (FileStream file = File.Create(path))
+						(icon as Icon ?? Icon.FromHandle(((Bitmap)icon).GetHicon())).Save(file);
+					key.SetValue(valueName, path);
+				}
+				return;
 			}
 		}
 

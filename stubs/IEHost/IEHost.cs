@@ -123,7 +123,7 @@ namespace IEHost
 			control.Height = info.ptActual.Y;
 			rebar.Controls.Add(control);
 			rebar.Height += control.Height;
-			ClientSize = new Size(Math.Max(ClientSize.Width, info.ptMinSize.X), ClientSize.Height);
+			ClientSize = new Size(Math.Max(ClientSize.Width, info.ptActual.X), ClientSize.Height);
 			band.ShowDW(true);
 		}
 
