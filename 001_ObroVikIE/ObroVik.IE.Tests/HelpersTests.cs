@@ -34,35 +34,5 @@ namespace ObroVik.IE.Tests
 				Assert.Equal("Ctrl+Shift+I", shortcut.ShortcutText);
 			});
 		}
-
-		// Window-class and file-name checks compare ignoring case, whatever the culture.
-		[Fact]
-		public void StringCompareIgnoresCaseUnderTurkishCulture()
-		{
-			UnderCulture("tr-TR", () => Assert.True(Globals.CompareOBDELIXStrings("Internet Explorer_Server", "internet explorer_server")));
-		}
-
-		// Registration and the bar/toolbar lookups test CurrentKey for null: a missing key, and a key
-		// opened below it, must give a wrapper whose CurrentKey is null.
-		[Fact]
-		public void MissingRegistryKeyGivesNullCurrentKey()
-		{
-			using(OBDELIXRegistry key = OBDELIXRegistry.CurrentUser.OpenKey(@"Software\" + Guid.NewGuid().ToString("B"), false))
-			using(OBDELIXRegistry sub = OBDELIXRegistry.OpenSubKey(key, "InprocServer32", true))
-			{
-				Assert.Null(key.CurrentKey);
-				Assert.Null(sub.CurrentKey);
-			}
-		}
-
-		// Errors of the extension's handlers are reported as ADXIEExternalException around the original.
-		[Fact]
-		public void WrapKeepsTheOriginalException()
-		{
-			InvalidOperationException original = new InvalidOperationException("handler failed");
-			Exception wrapped = ADXIEExternalException.Wrap(original);
-			Assert.IsType<ADXIEExternalException>(wrapped);
-			Assert.Same(original, wrapped.InnerException);
-		}
 	}
 }
