@@ -51,7 +51,7 @@ namespace ObroVik.IE
 
 		[Browsable(true)]
 		[DefaultValue("")]
-		[Category("Add-in Express IE Bar")]
+		[Category("IE Bar")]
 		[Description("The type name of the bar.")]
 		[RefreshProperties(RefreshProperties.Repaint)]
 		[TypeConverter(typeof(ADXIEForCheckingPurposesConverter))]
@@ -64,7 +64,7 @@ namespace ObroVik.IE
 
 		[Browsable(true)]
 		[DefaultValue("")]
-		[Category("Add-in Express IE Bar")]
+		[Category("IE Bar")]
 		[Description("The title of the bar.")]
 		public string Title
 		{
@@ -74,7 +74,7 @@ namespace ObroVik.IE
 
 		[Browsable(true)]
 		[DefaultValue("")]
-		[Category("Add-in Express IE Bar")]
+		[Category("IE Bar")]
 		[Description("Returns or sets the help string which is shown in the status bar when the user selects the menu item associated with the bar.")]
 		public string HelpText
 		{
@@ -84,7 +84,7 @@ namespace ObroVik.IE
 
 		[Browsable(true)]
 		[DefaultValue("")]
-		[Category("Add-in Express IE Bar")]
+		[Category("IE Bar")]
 		[Description("The text of the menu item associated with the bar. See menu View | Explorer Bars | %BarItem.MenuText%.")]
 		public string MenuText
 		{
@@ -97,7 +97,7 @@ namespace ObroVik.IE
 		/// </summary>
 		[Browsable(true)]
 		[DefaultValue(-1)]
-		[Category("Add-in Express IE Bar")]
+		[Category("IE Bar")]
 		[Description("The minimal size of the bar.")]
 		public int MinSize
 		{
@@ -110,7 +110,7 @@ namespace ObroVik.IE
 		/// </summary>
 		[Browsable(true)]
 		[DefaultValue(-1)]
-		[Category("Add-in Express IE Bar")]
+		[Category("IE Bar")]
 		[Description("The maximal size of the bar.")]
 		public int MaxSize
 		{

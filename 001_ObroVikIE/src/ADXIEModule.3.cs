@@ -252,7 +252,7 @@ namespace ObroVik.IE
 						{
 							if (rk1.CurrentKey != null)
 							{
-								ADXIEModule.SetInprocServer(rk1, t, t.FullName, "{184A2114-0FCB-4080-852C-F9C72581CBEA}");
+								ADXIEToolbar.SetInprocServer(rk1, t, t.FullName, "{184A2114-0FCB-4080-852C-F9C72581CBEA}");
 							}
 						}
 					}
@@ -262,7 +262,7 @@ namespace ObroVik.IE
 						{
 							if (rk1.CurrentKey != null)
 							{
-								ADXIEModule.SetInprocServer(rk1, t, t.FullName, "{184A2114-0FCB-4080-852C-F9C72581CBEA}");
+								ADXIEToolbar.SetInprocServer(rk1, t, t.FullName, "{184A2114-0FCB-4080-852C-F9C72581CBEA}");
 							}
 						}
 					}
@@ -810,7 +810,7 @@ namespace ObroVik.IE
 						{
 							if (rk1.CurrentKey != null)
 							{
-								ADXIEModule.SetInprocServer(rk1, t, t.FullName, "{184A2114-0FCB-4080-852C-F9C72581CBEA}");
+								ADXIEToolbar.SetInprocServer(rk1, t, t.FullName, "{184A2114-0FCB-4080-852C-F9C72581CBEA}");
 							}
 						}
 					}
@@ -820,7 +820,7 @@ namespace ObroVik.IE
 						{
 							if (rk1.CurrentKey != null)
 							{
-								ADXIEModule.SetInprocServer(rk1, t, t.FullName, "{184A2114-0FCB-4080-852C-F9C72581CBEA}");
+								ADXIEToolbar.SetInprocServer(rk1, t, t.FullName, "{184A2114-0FCB-4080-852C-F9C72581CBEA}");
 							}
 						}
 					}

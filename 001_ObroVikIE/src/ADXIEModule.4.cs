@@ -55,7 +55,7 @@ namespace ObroVik.IE
 				if (e is ADXIEExternalException)
 					strDetails = string.Format("An error occured in the code of the {0} Browser extension. See 'Details' section to get more detailed information about the error.", moduleName);
 				else
-					strDetails = "An error occured in the code of Add-in Express library. See 'Details' section to get more detailed information about the error.";
+					strDetails = "An error occured in the code of the library. See 'Details' section to get more detailed information about the error.";
 				OBDELIXExceptionManager.ShowDialog(string.Format("{0} error: the Browser extension has fired an exception. ", sender.GetType().FullName), strDetails, e, MessageBoxButtons.OK, MessageBoxIcon.Error, OBDELIXExceptionManager.UserErrorDefaultButton.Default);
 			}
 		}
@@ -1061,48 +1061,6 @@ namespace ObroVik.IE
 					types.Add(t);
 			}
 			return types;
-		}
-
-		/// <summary>
-		/// Points the class's InprocServer32 at the loader next to the assembly (adxloader.dll or
-		/// adxloader.&lt;assembly&gt;.dll) and records the assembly, the menu text and the object
-		/// type; without a loader a bare "mscoree.dll" server gets its full path.
-		/// </summary>
-		internal static void SetInprocServer(OBDELIXRegistry key, Type t, string menuValue, string objectType)
-		{
-			using (OBDELIXRegistry ipds = OBDELIXRegistry.OpenSubKey(key, "InprocServer32", true))
-			{
-				if (ipds.CurrentKey == null)
-					return;
-				string codeBase = (string)ipds.CurrentKey.GetValue("CodeBase", string.Empty);
-				if (codeBase == string.Empty)
-					codeBase = t.Assembly.CodeBase;
-				codeBase = Path.GetDirectoryName(codeBase.Replace("file:///", string.Empty));
-				string loader = Path.Combine(codeBase, "adxloader.dll");
-				if (!File.Exists(loader))
-					loader = Path.Combine(codeBase, "adxloader." + t.Assembly.GetName().Name + ".dll");
-				if (File.Exists(loader))
-				{
-					ipds.CurrentKey.SetValue(string.Empty, loader);
-					string token = string.Empty;
-					byte[] pk = t.Assembly.GetName().GetPublicKeyToken();
-					if (pk != null)
-					{
-						for (int i = 0; i < pk.Length; i++)
-							token += string.Format("{0:X2}", pk[i]);
-					}
-					ipds.CurrentKey.SetValue("Assembly", token != string.Empty ?
-						t.Assembly.GetName().Name + ", PublicKeyToken=" + token : t.Assembly.GetName().Name);
-					ipds.CurrentKey.DeleteSubKey(t.Assembly.GetName().Version.ToString(4), false);
-					key.CurrentKey.SetValue(string.Empty, menuValue);
-					key.CurrentKey.SetValue("ObjectType", objectType);
-				}
-				else if (Globals.CompareOBDELIXStrings((string)ipds.CurrentKey.GetValue(string.Empty, string.Empty), "mscoree.dll"))
-				{
-					ipds.CurrentKey.SetValue(string.Empty,
-						Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.System), "mscoree.dll"));
-				}
-			}
 		}
 
 		#endregion

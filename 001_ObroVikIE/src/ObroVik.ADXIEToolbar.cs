@@ -1232,7 +1232,7 @@ namespace ObroVik.IE
 			}
 		}
 
-		private static void SetInprocServer(OBDELIXRegistry key, Type t, string menuValue, string objectType)
+		internal static void SetInprocServer(OBDELIXRegistry key, Type t, string menuValue, string objectType)
 		{
 			using (OBDELIXRegistry ipds = OBDELIXRegistry.OpenSubKey(key, "InprocServer32", true))
 			{
