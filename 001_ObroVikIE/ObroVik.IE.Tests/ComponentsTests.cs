@@ -55,16 +55,6 @@ namespace ObroVik.IE.Tests
 			public override IContainer GetContainer() { return Components; }
 		}
 
-		/// <summary>The browser's site as a band sees it: it hands out the browser object.</summary>
-		class Site : IInputObjectSite, IServiceProviderCOM, IOleWindow
-		{
-			public object Browser = new object();
-			public void OnFocusChangeIS(object punkObj, int fSetFocus) { }
-			public void QueryService(ref Guid guidService, ref Guid riid, out object ppvObject) { ppvObject = Browser; }
-			public void GetWindow(out IntPtr phwnd) { phwnd = IntPtr.Zero; }
-			public void ContextSensitiveHelp(bool fEnterMode) { }
-		}
-
 		/// <summary>The native command-bar toolbar: every button gets id 7.</summary>
 		public class NativeToolbar
 		{
@@ -117,14 +107,14 @@ namespace ObroVik.IE.Tests
 						Assert.Equal(DBIMF.DBIMF_BREAK | DBIMF.DBIMF_NOGRIPPER, info.dwModeFlags);
 						Assert.Same(tb, m.ToolBarItem.ToolBarObj);
 
-						Site site = new Site();
-						((IObjectWithSite)tb).SetSite(site);
+						object browser = new object();
+						((IObjectWithSite)tb).SetSite(new IEHost.BandSite(browser));
 						object seen = null;
 						bool hidden = false;
 						tb.OnBeforeShow += delegate { seen = tb.IEObj; };
 						tb.OnBeforeHide += delegate { hidden = true; };
 						((IDeskBand)tb).ShowDW(true);
-						Assert.Same(site.Browser, seen);
+						Assert.Same(browser, seen);
 						((IDeskBand)tb).ShowDW(false);
 						Assert.True(hidden);
 					}
@@ -141,10 +131,8 @@ namespace ObroVik.IE.Tests
 		{
 			using (TestToolbar tb = new TestToolbar())
 			{
-				Site site = new Site();
 				SHDocVw.WebBrowserClass browser = new SHDocVw.WebBrowserClass();
-				site.Browser = browser;
-				((IObjectWithSite)tb).SetSite(site);
+				((IObjectWithSite)tb).SetSite(new IEHost.BandSite(browser));
 				ADXIENavigateErrorEventArgs error = null;
 				tb.NavigateError += delegate(ADXIENavigateErrorEventArgs e) { error = e; };
 				object missing = Type.Missing;

@@ -39,25 +39,11 @@ namespace ObroVik.IE.Tests
 		[Guid("8C3E4A9D-5F6B-4DAC-9E2F-3A4B5C6D7E8F")]
 		public class TestBar { }
 
-		/// <summary>IE's side of SetSite: the site hands out the browser (IWebBrowserApp) and nothing else.</summary>
-		private class Site : IServiceProviderCOM
-		{
-			private static readonly Guid IID_IWebBrowserApp = new Guid("0002DF05-0000-0000-C000-000000000046");
-			private readonly object browser;
-
-			public Site(object browser) { this.browser = browser; }
-
-			public void QueryService(ref Guid guidService, ref Guid riid, out object ppvObject)
-			{
-				ppvObject = guidService == IID_IWebBrowserApp ? browser : null;
-			}
-		}
-
 		/// <summary>Connects the module to a new stand-in browser and hands it a page to load.</summary>
 		private static WebBrowserClass Open(ADXIEModule module, out string page)
 		{
 			WebBrowserClass browser = new WebBrowserClass();
-			((IObjectWithSite)module).SetSite(new Site(browser));
+			((IObjectWithSite)module).SetSite(new IEHost.BandSite(browser));
 			page = Path.Combine(Path.GetTempPath(), "moduletests-" + Guid.NewGuid().ToString("N") + ".html");
 			File.WriteAllText(page, "<html><head><title>T</title></head><body><a href='x.jpg'>x</a></body></html>");
 			return browser;
