@@ -173,7 +173,7 @@ namespace ObroVik.IE
 			{
 				try
 				{
-					htmlEvents.Connect(pDisp.GetType().InvokeMember("Document", BindingFlags.GetProperty, null, pDisp, null));
+					htmlEvents.Connect(HTMLDocumentObj);
 				}
 				catch (Exception ex)
 				{
@@ -678,13 +678,9 @@ namespace ObroVik.IE
 			object eventObject = null;
 			try
 			{
-				IHTMLDocument2 doc = ieObj.GetType().InvokeMember("Document", BindingFlags.GetProperty, null, ieObj, null) as IHTMLDocument2;
+				IHTMLDocument2 doc = HTMLDocumentObj as IHTMLDocument2;
 				if (doc != null)
-				{
 					eventObject = doc.elementFromPoint(point & 0xFFFF, point >> 16);
-					if (Marshal.IsComObject(doc))
-						Marshal.ReleaseComObject(doc);
-				}
 			}
 			catch { }
 			foreach (ADXIECustomContextMenuCommandItem item in menuCommands)

@@ -119,7 +119,7 @@ namespace ObroVik.IE
 			IConnectionPointContainer container = ie as IConnectionPointContainer;
 			if (container != null)
 			{
-				Guid guid = new Guid("34A715A0-6587-11D0-924A-0020AFC7AC4D");
+				Guid guid = typeof(ADXIEWebBrowserEvents).GUID;
 				container.FindConnectionPoint(ref guid, out this.connectionPoint);
 				if (this.connectionPoint != null)
 				{
