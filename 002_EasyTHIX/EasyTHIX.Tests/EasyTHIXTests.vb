@@ -13,7 +13,7 @@ Imports Xunit
 ''' their texts kept.
 ''' </summary>
 Public NotInheritable Class EasyTHIXTests
-    Implements IDisposable
+    Implements IDisposable, IMessageFilter
 
     Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "easythix-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly userDir As String = folder & "/shareLow"
@@ -31,6 +31,7 @@ Public NotInheritable Class EasyTHIXTests
         File.WriteAllText(folder & "/iexplore", "#!/bin/sh" & vbLf & "echo ""$*"" > """ & folder & "/iexplore.args""" & vbLf)
         Process.Start("chmod", "+x """ & folder & "/iexplore""").WaitForExit()
         Environment.SetEnvironmentVariable("PATH", folder & ":" & oldPath)
+        Application.AddMessageFilter(Me)
         Dim ieModule As New EasyTHIX.IEModule()
         ' Errors are kept instead of shown: this Mono's Process.Start cannot open the finished gallery.
         AddHandler ieModule.OnError, Sub(e As ADXIEErrorEventArgs)
@@ -139,20 +140,30 @@ Public NotInheritable Class EasyTHIXTests
         Assert.False(File.Exists(userDir & "/etg1.html"))
     End Sub
 
-    ''' <summary>Answers message boxes and, when asked, presses Cancel on the wait form.</summary>
+    ''' <summary>Answers message boxes and keeps their texts.</summary>
     Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs) Handles answerTimer.Tick
         For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If form.GetType().Name = "MessageBoxForm" AndAlso form.Visible Then
                 messages.Add(form.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form))
                 form.Close()
-            ElseIf cancelWaitForm AndAlso TypeOf form Is EasyTHIX.WaitForm AndAlso form.Visible Then
-                DirectCast(form.Controls("CancelAll"), Button).PerformClick()
             End If
         Next
     End Sub
 
+    ''' <summary>When asked, presses Cancel on the wait form at the first message that the command's
+    ''' Application.DoEvents hands on after the form is shown (Mono queues one as the form is placed).</summary>
+    Private Function PreFilterMessage(ByRef m As Message) As Boolean Implements IMessageFilter.PreFilterMessage
+        If cancelWaitForm Then
+            For Each waitForm As EasyTHIX.WaitForm In Application.OpenForms.OfType(Of EasyTHIX.WaitForm)().ToList()
+                If waitForm.Visible Then DirectCast(waitForm.Controls("CancelAll"), Button).PerformClick()
+            Next
+        End If
+        Return False
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         answerTimer.Dispose()
+        Application.RemoveMessageFilter(Me)
         For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
             form.Close()
         Next

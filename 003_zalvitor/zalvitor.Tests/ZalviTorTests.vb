@@ -26,6 +26,10 @@ Public Class ZalviTorTests
             Assert.Equal(titles, XDocument.Load(tb.FavouritesFile).Root.Elements("book").Select(Function(b) b.Element("title").Value))
             Assert.Equal(titles, {tb.Bar.Book1, tb.Bar.Book2, tb.Bar.Book3, tb.Bar.Book4, tb.Bar.Book5}.Where(Function(b) b.Visible).Select(Function(b) b.Text))
             Assert.Equal({"Add favorite", "Edit favorites", ""}.Concat(titles), MenuTexts(tb.Bar.BookmarksMenuItem))
+            ' Each menu fits its strip; one that does not is neither drawn nor opened by a click.
+            For Each menu As ToolStripMenuItem In {tb.Bar.BookmarksMenuItem, tb.Bar.HighlightsMenuItem, tb.Bar.SettingsToolStripMenuItem1}
+                Assert.Equal(ToolStripItemPlacement.Main, menu.Placement)
+            Next
         End Using
     End Sub
 
