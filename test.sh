@@ -11,7 +11,10 @@ for a in 001_ObroVikIE/ObroVik.IE.Tests/bin/Debug/net48/ObroVik.IE.Tests.dll \
   [ -f "$a" ] && asms="$asms $a"
 done
 out=$(mktemp)
-xvfb-run -a mono "$runner" $asms -noappdomain -parallel none 2>&1 | tee "$out"
+# Under a window manager (openbox), as a user's desktop has one: it gives activation back after a
+# message box closes, later than Windows does, and the ZalviTor tests must meet that.
+xvfb-run -a sh -c 'ready=$(mktemp -u); openbox --startup "touch $ready" & until [ -e "$ready" ]; do sleep 0.1; done
+  rm "$ready"; mono "$@"' sh "$runner" $asms -noappdomain -parallel none 2>&1 | tee "$out"
 read total failed < <(sed -n '/TEST EXECUTION SUMMARY/,$p' "$out" | grep -E 'Total:' | grep -v 'GRAND' |
   awk -F'[:,]' '{t+=$2; e+=$4; f+=$6} END {print t+0, e+f+0}')
 [ "$total" -gt 0 ] || failed=$((failed + 1))

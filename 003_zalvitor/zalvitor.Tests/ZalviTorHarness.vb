@@ -114,22 +114,14 @@ Friend NotInheritable Class ShownToolBar
     End Sub
 
     ''' <summary>
-    ''' Makes form the active window, as the window manager does for the window a user clicks in (the
-    ''' dialogs' handlers read Form.ActiveForm; Xvfb runs no window manager), then clicks its control.
+    ''' Asks the window manager to make form the active window, as a user's click in it does (the
+    ''' dialogs' handlers read Form.ActiveForm), waits until it is, then clicks its control.
     ''' </summary>
     Public Shared Sub Click(ByVal form As Form, ByVal name As String)
-        Activate(form)
+        form.Activate()
+        WaitFor(Function() Form.ActiveForm Is form)
         Dim button As Object = form.Controls(name)
         button.PerformClick()
-    End Sub
-
-    Public Shared Sub Activate(ByVal form As Form)
-        Dim x11 As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
-        Dim display As IntPtr = x11.GetField("DisplayHandle", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-        Dim window As IntPtr = form.Handle
-        XChangeProperty(display, XDefaultRootWindow(display), XInternAtom(display, "_NET_ACTIVE_WINDOW", False), XInternAtom(display, "WINDOW", False), 32, 0, window, 1)
-        XFlush(display)
-        Application.DoEvents()
     End Sub
 
     ''' <summary>Raises a control event that has no PerformClick (OnClick of a picture, OnDoubleClick of a list, OnTick of a timer).</summary>
@@ -154,14 +146,6 @@ Friend NotInheritable Class ShownToolBar
         Directory.Delete(Folder, True)
     End Sub
 
-    <DllImport("libX11.so.6")> Private Shared Function XInternAtom(ByVal display As IntPtr, ByVal name As String, ByVal onlyIfExists As Boolean) As IntPtr
-    End Function
-    <DllImport("libX11.so.6")> Private Shared Function XDefaultRootWindow(ByVal display As IntPtr) As IntPtr
-    End Function
-    <DllImport("libX11.so.6")> Private Shared Function XChangeProperty(ByVal display As IntPtr, ByVal window As IntPtr, ByVal prop As IntPtr, ByVal type As IntPtr, ByVal format As Integer, ByVal mode As Integer, ByRef data As IntPtr, ByVal elements As Integer) As Integer
-    End Function
-    <DllImport("libX11.so.6")> Private Shared Function XFlush(ByVal display As IntPtr) As Integer
-    End Function
 End Class
 
 ''' <summary>The browser's DWebBrowserEvents2 as far as the tests listen: BeforeNavigate2.</summary>
