@@ -1,6 +1,7 @@
 using System;
 using System.ComponentModel;
 using System.IO;
+using System.Reflection;
 using System.Runtime.InteropServices;
 using Interop.SHDocVw;
 using Microsoft.Win32;
@@ -24,8 +25,8 @@ namespace ObroVik.IE.Tests
 			{
 				Command = new ADXIECommandItem(components) { Caption = "Test", CommandGuid = "{9D4F5B0E-6A7C-4EBD-8F3A-4B5C6D7E8F90}", ActiveIcon = "Icons.TestIcon", InactiveIcon = "Icons.TestIcon" };
 				Commands.Add(Command);
-				ToolBars.Add(new ADXIEToolBarItem(components) { ToolBarType = typeof(TestToolBar).FullName });
-				Bars.Add(new ADXIEBarItem(components) { BarType = typeof(TestBar).FullName });
+				ToolBars.Add(new ADXIEToolBarItem(components) { ToolBarType = typeof(TestToolBar).FullName, MenuText = "Test toolbar" });
+				Bars.Add(new ADXIEBarItem(components) { BarType = typeof(TestBar).FullName, MenuText = "Test bar" });
 			}
 
 			public override IContainer GetContainer() => components;
@@ -141,10 +142,43 @@ namespace ObroVik.IE.Tests
 			}
 		}
 
-		// Without a CLSID key under HKCR the entries go below HKCU (Mono's registry here).
+		// The framework's tab messages reach the module's window procedure, which raises the tab events and no OnSendMessage.
+		[Fact]
+		public void TabMessagesRaiseTheTabEvents()
+		{
+			TestModule module = new TestModule();
+			string events = string.Empty;
+			module.OnTabCreated += (s, e) => events += "created ";
+			module.OnTabActivated += (s, e) => events += "activated ";
+			module.OnTabMoved += (s, e) => events += "moved ";
+			module.OnTabClosed += (s, e) => events += "closed ";
+			module.OnSendMessage += e => events += e.Message + " ";
+			string page;
+			Open(module, out page);
+			try
+			{
+				var window = System.Windows.Forms.NativeWindow.FromHandle(module.NativeWindowHandle);
+				// CheckTabChangedMessage (posted by SetSite), then the tab band's messages.
+				foreach (int msg in new int[] { 11782, 11800, 11802, 11803, 11801 })
+					typeof(System.Windows.Forms.NativeWindow).GetMethod("WndProc", BindingFlags.Instance | BindingFlags.NonPublic)
+						.Invoke(window, new object[] { System.Windows.Forms.Message.Create(window.Handle, msg, IntPtr.Zero, IntPtr.Zero) });
+				Assert.Equal("created activated moved closed ", events);
+			}
+			finally
+			{
+				module.Dispose();
+				File.Delete(page);
+			}
+		}
+
+		// Without a CLSID key under HKCR the entries go below HKCU (Mono's registry here). The bands'
+		// CLSID keys stand for the ones regasm writes before it calls the register functions.
 		[Fact]
 		public void RegisterWritesWhatIEAndTheBandsReadAndUnregisterRemovesIt()
 		{
+			string toolbarClass = @"Software\Classes\CLSID\" + typeof(TestToolBar).GUID.ToString("B");
+			string barClass = @"Software\Classes\CLSID\" + typeof(TestBar).GUID.ToString("B");
+			string category = @"\Implemented Categories\{00021493-0000-0000-C000-000000000046}";
 			string bho = @"Software\Microsoft\Windows\CurrentVersion\Explorer\Browser Helper Objects\" + typeof(TestModule).GUID.ToString("B");
 			string toolbars = @"Software\Microsoft\Internet Explorer\Toolbar";
 			string bar = @"Software\Microsoft\Internet Explorer\Explorer Bars\" + typeof(TestBar).GUID.ToString("B");
@@ -152,7 +186,15 @@ namespace ObroVik.IE.Tests
 			string command = @"Software\Microsoft\Internet Explorer\Extensions\{9D4F5B0E-6A7C-4EBD-8F3A-4B5C6D7E8F90}";
 			try
 			{
+				Registry.CurrentUser.CreateSubKey(toolbarClass).SetValue(string.Empty, typeof(TestToolBar).FullName);
+				Registry.CurrentUser.CreateSubKey(barClass).SetValue(string.Empty, typeof(TestBar).FullName);
+				// The toolbar's register function runs before the module's, the bar's after it.
+				ADXIEToolbar.RegisterIEToolBarInternal(typeof(TestToolBar));
 				ADXIEModule.RegisterIEModuleInternal(typeof(TestModule));
+				ADXIEBar.RegisterIEBarInternal(typeof(TestBar));
+				Assert.Equal("Test toolbar", Registry.CurrentUser.OpenSubKey(toolbarClass).GetValue(string.Empty));
+				Assert.Equal("Test bar", Registry.CurrentUser.OpenSubKey(barClass).GetValue(string.Empty));
+				Assert.NotNull(Registry.CurrentUser.OpenSubKey(barClass + category));
 				Assert.NotNull(Registry.CurrentUser.OpenSubKey(bho));
 				Assert.Equal(typeof(TestModule).FullName, Registry.CurrentUser.OpenSubKey(toolbars).GetValue(toolbarValue));
 				Assert.Equal(typeof(TestModule).FullName, Registry.CurrentUser.OpenSubKey(bar).GetValue(string.Empty));
@@ -170,9 +212,14 @@ namespace ObroVik.IE.Tests
 				Assert.Null(Registry.CurrentUser.OpenSubKey(bar));
 				Assert.Null(Registry.CurrentUser.OpenSubKey(command));
 				Assert.False(File.Exists(script) || File.Exists(icon));
+				Assert.Null(Registry.CurrentUser.OpenSubKey(toolbarClass).GetValue("MenuText"));
+				Assert.Null(Registry.CurrentUser.OpenSubKey(barClass).GetValue("MenuText"));
+				Assert.Null(Registry.CurrentUser.OpenSubKey(barClass + category));
 			}
 			finally
 			{
+				Registry.CurrentUser.DeleteSubKeyTree(toolbarClass, false);
+				Registry.CurrentUser.DeleteSubKeyTree(barClass, false);
 				Registry.CurrentUser.DeleteSubKeyTree(bho, false);
 				Registry.CurrentUser.DeleteSubKeyTree(bar, false);
 				Registry.CurrentUser.DeleteSubKeyTree(command, false);

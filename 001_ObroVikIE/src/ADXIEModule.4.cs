@@ -31,6 +31,7 @@ namespace ObroVik.IE
 		private const string ExplorerBarsKeyName = @"Software\Microsoft\Internet Explorer\Explorer Bars\";
 		private const string ExtensionsKeyName = @"Software\Microsoft\Internet Explorer\Extensions\";
 		private const string MenuExtKeyName = @"Software\Microsoft\Internet Explorer\MenuExt\";
+		private const string ExplorerBarCategoryKeyName = @"Implemented Categories\{00021493-0000-0000-C000-000000000046}";
 		/// <summary>
 		/// The CLSID IE gives its toolbar button and menu item extensions.
 		/// </summary>
@@ -597,7 +598,9 @@ namespace ObroVik.IE
 			{
 				switch (m.Msg)
 				{
+					// SetSite posts it once, when IE has attached the module to its new tab.
 					case (int)CheckTabChangedMessage:
+						owner.Raise(owner.extraHandler3, owner, EventArgs.Empty);
 						break;
 					case TabCommandMessage:
 						owner.DoTabChange((uint)m.WParam.ToInt32());
@@ -645,6 +648,12 @@ namespace ObroVik.IE
 						break;
 					case Win32.WM_ADXCLOSETAB:
 						owner.Raise(owner.extraHandler4, owner, EventArgs.Empty);
+						break;
+					// The tab band's move of the active tab: begun, then done.
+					case Win32.WM_ADXBEFORENAVIGATETAB:
+						break;
+					case Win32.WM_ADXNAVIGATECOMPLETETAB:
+						owner.Raise(owner.extraHandler1, owner, EventArgs.Empty);
 						break;
 					default:
 						if (m.Msg >= WM_USER)
@@ -856,7 +865,8 @@ namespace ObroVik.IE
 		/// Browser Helper Objects key IE loads the module from, and for the module's toolbars and
 		/// explorer bars the values their constructors read back to find the module type: the
 		/// value {toolbar CLSID} of ...\Internet Explorer\Toolbar and the default value of
-		/// ...\Internet Explorer\Explorer Bars\{bar CLSID}; then the command items (RegisterCommands).
+		/// ...\Internet Explorer\Explorer Bars\{bar CLSID}; then the bands' menu texts (RegisterMenuTexts)
+		/// and the command items (RegisterCommands).
 		/// Like the other registration code, each entry goes below HKLM when the class is registered
 		/// under HKCR, else below HKCU.
 		/// </summary>
@@ -866,16 +876,17 @@ namespace ObroVik.IE
 			try
 			{
 				RegistrationRoot(t).CreateSubKey(BHOKeyName + t.GUID.ToString("B")).Close();
-				foreach (Type tb in BandTypes(module, true))
+				foreach (Type tb in BandTypes(module, true).Keys)
 				{
 					using (RegistryKey key = RegistrationRoot(tb).CreateSubKey(ToolbarKeyName))
 						key.SetValue(tb.GUID.ToString("B"), t.FullName);
 				}
-				foreach (Type bar in BandTypes(module, false))
+				foreach (Type bar in BandTypes(module, false).Keys)
 				{
 					using (RegistryKey key = RegistrationRoot(bar).CreateSubKey(ExplorerBarsKeyName + bar.GUID.ToString("B")))
 						key.SetValue(string.Empty, t.FullName);
 				}
+				RegisterMenuTexts(module, true);
 				RegisterCommands(t, module);
 			}
 			finally
@@ -894,7 +905,7 @@ namespace ObroVik.IE
 			try
 			{
 				RegistrationRoot(t).DeleteSubKeyTree(BHOKeyName + t.GUID.ToString("B"), false);
-				foreach (Type tb in BandTypes(module, true))
+				foreach (Type tb in BandTypes(module, true).Keys)
 				{
 					using (RegistryKey key = RegistrationRoot(tb).OpenSubKey(ToolbarKeyName, true))
 					{
@@ -902,8 +913,9 @@ namespace ObroVik.IE
 							key.DeleteValue(tb.GUID.ToString("B"), false);
 					}
 				}
-				foreach (Type bar in BandTypes(module, false))
+				foreach (Type bar in BandTypes(module, false).Keys)
 					RegistrationRoot(bar).DeleteSubKeyTree(ExplorerBarsKeyName + bar.GUID.ToString("B"), false);
+				RegisterMenuTexts(module, false);
 				UnregisterCommands(t, module);
 			}
 			finally
@@ -1043,20 +1055,59 @@ namespace ObroVik.IE
 		}
 
 		/// <summary>
-		/// The toolbar (or explorer bar) classes the module's items name, found in the module's assembly.
+		/// The toolbar (or explorer bar) classes the module's items name, found in the module's assembly,
+		/// each with its item's MenuText.
 		/// </summary>
-		private static ArrayList BandTypes(ADXIEModule module, bool toolbars)
+		private static Hashtable BandTypes(ADXIEModule module, bool toolbars)
 		{
-			ArrayList types = new ArrayList();
+			Hashtable types = new Hashtable();
 			int count = toolbars ? module.ToolBars.Count : module.Bars.Count;
 			for (int i = 0; i < count; i++)
 			{
 				string name = toolbars ? module.ToolBars[i].ToolBarType : module.Bars[i].BarType;
 				Type t = module.GetType().Assembly.GetType(name, false);
 				if (t != null)
-					types.Add(t);
+					types[t] = toolbars ? module.ToolBars[i].MenuText : module.Bars[i].MenuText;
 			}
 			return types;
+		}
+
+		/// <summary>
+		/// Writes each toolbar's and explorer bar's MenuText in the band's CLSID key, where the bands'
+		/// register functions read it, and makes it the key's default value as they do (the name IE
+		/// lists under View > Toolbars or View > Explorer Bars), whichever of them regasm calls first.
+		/// A bar's key also gets the explorer-bar category, without which IE does not list it. With
+		/// register false, MenuText and the category are removed. The key is the one those functions
+		/// open: under HKCR when there, else below HKCU\Software\Classes.
+		/// </summary>
+		private static void RegisterMenuTexts(ADXIEModule module, bool register)
+		{
+			foreach (bool toolbars in new bool[] { true, false })
+			{
+				foreach (DictionaryEntry band in BandTypes(module, toolbars))
+				{
+					string name = @"CLSID\" + ((Type)band.Key).GUID.ToString("B");
+					using (RegistryKey key = OBDELIXRegistry.ClassesRoot.OpenKey(name, true).CurrentKey ??
+						OBDELIXRegistry.CurrentUser.OpenKey(@"Software\Classes\" + name, true).CurrentKey)
+					{
+						if (key == null)
+							continue;
+						if (!register)
+						{
+							key.DeleteValue("MenuText", false);
+							key.DeleteSubKeyTree(ExplorerBarCategoryKeyName, false);
+							continue;
+						}
+						if ((string)band.Value != string.Empty)
+						{
+							key.SetValue("MenuText", band.Value);
+							key.SetValue(string.Empty, band.Value);
+						}
+						if (!toolbars)
+							key.CreateSubKey(ExplorerBarCategoryKeyName).Close();
+					}
+				}
+			}
 		}
 
 		#endregion
