@@ -1,10 +1,12 @@
 // Stands in for Internet Explorer: it does IE's part for one add-on and no more. It loads the add-on
 // assembly, creates its ADXIEModule subclass and gives it a site (IObjectWithSite.SetSite) whose
 // QueryService answers the stand-in browser (stubs/SHDocVw); it shows the module's toolbars as IE's
-// rebar does (IDeskBand), an address box, and a page area listing the page's title and links. The
-// page's context menu and the Tools menu run the module's commands through the add-on's
-// ADXIECommandDispatcher with the page's window object, as IE's script extensions do. Everything runs
-// on the UI thread, as on an IE tab's thread. Usage: IEHost <add-on assembly> [url]
+// rebar does (IDeskBand) and its explorer bars beside the page when chosen under View > Explorer Bars,
+// an address box, and a page area listing the page's title and links. The page's context menu and the
+// Tools menu run the module's commands through the add-on's ADXIECommandDispatcher with the page's
+// window object, as IE's script extensions do. When the window closes, it closes the bands and takes
+// the site from them and the module. Everything runs on the UI thread, as on an IE tab's thread.
+// Usage: IEHost <add-on assembly> [url]
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -67,6 +69,8 @@ namespace IEHost
 		private readonly TextBox address = new TextBox();
 		private readonly Panel rebar = new Panel();
 		private readonly ListBox page = new ListBox();
+		private readonly List<IDeskBand> bands = new List<IDeskBand>();
+		private readonly BandSite site;
 
 		public HostWindow(Type moduleType)
 		{
@@ -74,6 +78,8 @@ namespace IEHost
 			ClientSize = new Size(800, 560);
 			MenuStrip menu = new MenuStrip();
 			ToolStripMenuItem tools = new ToolStripMenuItem("Tools");
+			ToolStripMenuItem explorerBars = new ToolStripMenuItem("Explorer Bars");
+			menu.Items.Add(new ToolStripMenuItem("View", null, explorerBars));
 			menu.Items.Add(tools);
 			rebar.Dock = DockStyle.Top;
 			rebar.Height = 0;
@@ -92,12 +98,20 @@ namespace IEHost
 			((IConnectionPointContainer)browser).FindConnectionPoint(ref events, out point);
 			point.Advise(this, out cookie);
 
-			BandSite site = new BandSite(browser, rebar);
+			site = new BandSite(browser, rebar);
 			module = (ADXIEModule)Activator.CreateInstance(moduleType);
 			((IObjectWithSite)module).SetSite(site);
 			dispatcherType = Array.Find(moduleType.GetNestedTypes(), t => t.IsSubclassOf(typeof(ADXIEModule.ADXIECommandDispatcher)));
 			for (int i = 0; i < module.ToolBars.Count; i++)
-				AddBand(moduleType.Assembly.GetType(module.ToolBars[i].ToolBarType), i, site);
+				AddBand(moduleType.Assembly.GetType(module.ToolBars[i].ToolBarType), i);
+			for (int i = 0; i < module.Bars.Count; i++)
+			{
+				ToolStripMenuItem item = new ToolStripMenuItem(module.Bars[i].MenuText);
+				Type type = moduleType.Assembly.GetType(module.Bars[i].BarType);
+				int bandID = i;
+				item.Click += delegate { ChooseBar(item, type, bandID); };
+				explorerBars.DropDownItems.Add(item);
+			}
 			AddCommands(page.ContextMenuStrip.Items, ADXIECommandMenuType.ShowInContextMenu);
 			AddCommands(tools.DropDownItems, ADXIECommandMenuType.cmtShowInToolsMenu);
 		}
@@ -108,23 +122,74 @@ namespace IEHost
 			browser.Navigate(url, ref none, ref none, ref none, ref none);
 		}
 
-		/// <summary>As IE's rebar: create the band, give it the site, ask its size, take its window, show it.</summary>
-		private void AddBand(Type type, int bandID, BandSite site)
+		/// <summary>As IE: create the band, give it the site, ask its size, take its window.</summary>
+		private IDeskBand CreateBand(Type type, int bandID, ref DESKBANDINFO info, out Control control)
 		{
 			IDeskBand band = (IDeskBand)Activator.CreateInstance(type);
+			bands.Add(band);
 			((IObjectWithSite)band).SetSite(site);
-			DESKBANDINFO info = new DESKBANDINFO();
 			info.dwMask = DBIM.MINSIZE | DBIM.MAXSIZE | DBIM.INTEGRAL | DBIM.ACTUAL | DBIM.TITLE | DBIM.MODEFLAGS | DBIM.BKCOLOR;
 			band.GetBandInfo(bandID, 0, ref info);
 			IntPtr hwnd;
 			band.GetWindow(out hwnd);
-			Control control = Control.FromHandle(hwnd);
+			control = Control.FromHandle(hwnd);
+			return band;
+		}
+
+		/// <summary>As IE's rebar: place the toolbar above the page and show it.</summary>
+		private void AddBand(Type type, int bandID)
+		{
+			DESKBANDINFO info = new DESKBANDINFO();
+			Control control;
+			IDeskBand band = CreateBand(type, bandID, ref info, out control);
 			control.Dock = DockStyle.Top;
 			control.Height = info.ptActual.Y;
 			rebar.Controls.Add(control);
 			rebar.Height += control.Height;
 			ClientSize = new Size(Math.Max(ClientSize.Width, info.ptActual.X), ClientSize.Height);
 			band.ShowDW(true);
+		}
+
+		/// <summary>As IE's View > Explorer Bars: the first choice creates the bar beside the page; each choice shows or hides it.</summary>
+		private void ChooseBar(ToolStripMenuItem item, Type type, int bandID)
+		{
+			if (item.Tag == null)
+			{
+				DESKBANDINFO info = new DESKBANDINFO();
+				Control control;
+				item.Tag = CreateBand(type, bandID, ref info, out control);
+				control.Dock = DockStyle.Left;
+				control.Width = Math.Max(control.Width, info.ptMinSize.X);
+				Controls.Add(control);
+				Controls.SetChildIndex(control, 1);
+			}
+			item.Checked = !item.Checked;
+			((IDeskBand)item.Tag).ShowDW(item.Checked);
+		}
+
+		/// <summary>As IE when its window closes: hide and close the bands, then take the site from them and the module.</summary>
+		protected override void OnFormClosed(FormClosedEventArgs e)
+		{
+			foreach (IDeskBand band in bands)
+			{
+				band.ShowDW(false);
+				band.CloseDW(0);
+				Unsite(band);
+			}
+			Unsite(module);
+			base.OnFormClosed(e);
+		}
+
+		/// <summary>IE takes no notice of what SetSite(null) returns; here the framework's ReleaseComObject of the managed stand-ins throws after its handlers.</summary>
+		private static void Unsite(object unit)
+		{
+			try
+			{
+				((IObjectWithSite)unit).SetSite(null);
+			}
+			catch (ArgumentException)
+			{
+			}
 		}
 
 		private void AddCommands(ToolStripItemCollection items, ADXIECommandMenuType shownIn)
