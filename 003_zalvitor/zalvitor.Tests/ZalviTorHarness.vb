@@ -168,7 +168,8 @@ Friend NotInheritable Class NavigationRecorder
 End Class
 
 ''' <summary>
-''' Answers every message box shown while it lives (on any thread) with OK and keeps its text.
+''' Answers every message box shown while it lives (on any thread) with OK and keeps its text,
+''' as a user's click can: once the window manager has made the box the active window.
 ''' </summary>
 Friend NotInheritable Class MessageBoxes
     Implements IDisposable
@@ -177,7 +178,7 @@ Friend NotInheritable Class MessageBoxes
     Private WithEvents timer As New System.Windows.Forms.Timer With {.Interval = 50, .Enabled = True}
 
     Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs) Handles timer.Tick
-        For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Tag Is Nothing).ToList()
+        For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Tag Is Nothing AndAlso f Is Form.ActiveForm).ToList()
             box.Tag = Texts
             SyncLock Texts
                 Texts.Add(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
