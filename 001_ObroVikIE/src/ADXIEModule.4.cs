@@ -566,7 +566,7 @@ namespace ObroVik.IE
 		/// FindWindow finds the windows of all modules of that type, in every IE process. It takes
 		/// the module's private messages; other messages from WM_USER up raise OnSendMessage.
 		/// </summary>
-		internal class InternalMessaging : NativeWindow, IDisposable
+		internal class InternalMessaging : MessagingWindow
 		{
 			private ADXIEModule owner;
 
@@ -576,22 +576,6 @@ namespace ObroVik.IE
 				CreateParams cp = new CreateParams();
 				cp.Caption = windowName;
 				this.CreateHandle(cp);
-			}
-
-			public void Dispose()
-			{
-				if (this.Handle == IntPtr.Zero)
-					return;
-				try
-				{
-					this.DestroyHandle();
-				}
-				catch (InvalidCastException)
-				{
-					// Mono's X11 driver takes every window it destroys for a Control's; a plain
-					// NativeWindow can only give its window up there.
-					this.ReleaseHandle();
-				}
 			}
 
 			protected override void WndProc(ref Message m)

@@ -290,7 +290,7 @@ namespace ObroVik.IE
 		/// messages 11778/11779 (activate/deactivate), 11780 (show, lParam 1, or hide, 0) and 11781
 		/// (connected) to the control, and every other message to DoOnSendMessage.
 		/// </summary>
-		internal class InternalMessaging : NativeWindow, IDisposable
+		internal class InternalMessaging : MessagingWindow
 		{
 			private ADXIEUserControl owner;
 
@@ -300,22 +300,6 @@ namespace ObroVik.IE
 				CreateParams cp = new CreateParams();
 				cp.Caption = windowName;
 				this.CreateHandle(cp);
-			}
-
-			public void Dispose()
-			{
-				if (this.Handle == IntPtr.Zero)
-					return;
-				try
-				{
-					this.DestroyHandle();
-				}
-				catch (InvalidCastException)
-				{
-					// Mono's X11 driver takes every window it destroys for a Control's; a plain
-					// NativeWindow can only give its window up there.
-					this.ReleaseHandle();
-				}
 			}
 
 			protected override void WndProc(ref Message m)
@@ -340,6 +324,29 @@ namespace ObroVik.IE
 						break;
 				}
 				base.WndProc(ref m);
+			}
+		}
+	}
+
+	/// <summary>
+	/// Base of the hidden InternalMessaging windows of modules, bars and toolbars: Dispose gives the
+	/// window up.
+	/// </summary>
+	internal class MessagingWindow : NativeWindow, IDisposable
+	{
+		public void Dispose()
+		{
+			if (this.Handle == IntPtr.Zero)
+				return;
+			try
+			{
+				this.DestroyHandle();
+			}
+			catch (InvalidCastException)
+			{
+				// Mono's X11 driver takes every window it destroys for a Control's; a plain
+				// NativeWindow can only give its window up there.
+				this.ReleaseHandle();
 			}
 		}
 	}
