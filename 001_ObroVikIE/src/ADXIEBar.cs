@@ -537,7 +537,7 @@ namespace ObroVik.IE
 									ADXIEBar bar = currentModule.Bars[j].BarObj;
 									if(bar != null)
 									{
-										a.Add(bar.MainWindowHandle);
+										a.Add(bar.hwndParent);
 									}
 								}
 							}
@@ -566,9 +566,9 @@ namespace ObroVik.IE
 										// Keeps only instances sharing this bar's main window, so
 										// the result holds copies of this bar's own handle, one
 										// per such instance.
-										if(bar.MainWindowHandle.Equals(this.MainWindowHandle))
+										if(bar.hwndParent.Equals(this.hwndParent))
 										{
-											a.Add(bar.MainWindowHandle);
+											a.Add(bar.hwndParent);
 										}
 									}
 								}
