@@ -160,6 +160,7 @@ namespace ObroVik.IE
 				if(mainWindows != null)
 				{
 					short guidToken = (short)0;
+					this.tokenSum = 0;
 					byte[] publicKey = this.ieModule.GetType().Assembly.GetName().GetPublicKeyToken();
 					if(publicKey != null)
 					{
