@@ -1082,7 +1082,7 @@ namespace ObroVik.IE
         {
           // lParam carries screen coordinates: X in the low word, Y in the high word. They are
           // converted to client coordinates before being passed to elementFromPoint.
-          int x = lParam & 0xffff;
+          int x = (short)(lParam & 0xffff);
           int y = (lParam >> 16);
           POINT pt = new POINT();
           pt.x = x;
