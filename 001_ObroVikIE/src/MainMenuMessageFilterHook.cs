@@ -340,7 +340,7 @@ namespace ObroVik.IE
 							POINT pos = new POINT();
 							// Screen coordinates are packed in lParam, low 16 bits x and high bits
 							// y, e.g. 0x00C80064 gives x 100, y 200.
-							pos.x = wMsg.lParam & 0xFFFF;
+							pos.x = unchecked((short)(wMsg.lParam & 0xFFFF));
 							pos.y = wMsg.lParam >> 16;
 							Win32.ScreenToClient(this.hwndMainMenu, ref pos);
 							int curIndex = Win32.SendMessage(hwndMainMenu, Win32.TB_HITTEST, 0, ref pos);
