@@ -344,7 +344,7 @@ namespace ObroVik.IE
                     Win32.PostMessage(hwndCommands, (uint)Win32.Msgs.WM_KEYUP, (int)Keys.Down, 0);
                     return 1;
                 }
-                else if (lpMsg.message == (int)Win32.Msgs.WM_INITMENUPOPUP)
+                else if (lpMsg.message == Win32.WM_MENUSELECT)
                 {
                     isSubMenu = false;
                     firstStart = false;
@@ -465,10 +465,9 @@ namespace ObroVik.IE
                     // toolbar client coordinates so TB_HITTEST can find the button under the
                     // cursor.
                     POINT pt = new POINT();
-                    pt.x = (int)(lpMsg.lParam & 0xFFFF);
-                    // Only the low and high 16-bit words are taken, so a negative coordinate on a
-                    // monitor left of or above the primary one becomes a large positive number
-                    // here.
+                    pt.x = unchecked((short)(lpMsg.lParam & 0xFFFF));
+                    // The low and high 16-bit words are read as signed values, so a coordinate on a
+                    // monitor left of or above the primary one stays negative here.
                     pt.y = (int)(lpMsg.lParam >> 16);
                     Win32.ScreenToClient(hwndCommands, ref pt);
                     int idx = Win32.SendMessage(hwndCommands, (uint)Win32.Msgs.TB_HITTEST, 0, ref pt);
