@@ -490,7 +490,7 @@ namespace ObroVik.IE
 								// The loop reads the same collection it has locked, so the count
 								// cannot change during the loop.
 								ADXIEModule m = CurrentInstance.GetValueList()[i] as ADXIEModule;
-								res1[i] = m.NativeWindowHandle;
+								res1[i] = m.nativeWindow != null ? m.nativeWindow.Handle : IntPtr.Zero;
 							}
 							return res1;
 						}
@@ -501,8 +501,8 @@ namespace ObroVik.IE
 							for(int i = 0; i < CurrentInstance.Count; i++)
 							{
 								ADXIEModule m = CurrentInstance.GetValueList()[i] as ADXIEModule;
-								if(m.MainWindowHandle.Equals(this.MainWindowHandle))
-									list.Add(m.NativeWindowHandle);
+								if(m.hwndParent.Equals(this.hwndParent))
+									list.Add(m.nativeWindow != null ? m.nativeWindow.Handle : IntPtr.Zero);
 							}
 							if(list.Count > 0)
 							{

@@ -382,7 +382,7 @@ namespace ObroVik.IE
 								{
 									ADXIEToolbar tb = m.ToolBars[index].ToolBarObj;
 									if (tb != null)
-										al.Add(tb.MainWindowHandle);
+										al.Add(tb.hwndParent);
 								}
 							}
 							if (al.Count > 0)
@@ -410,8 +410,8 @@ namespace ObroVik.IE
 									// collected, so this toolbar's own handle is included whenever
 									// it is registered.
 									if (tb != null)
-									if (tb.MainWindowHandle.Equals(this.MainWindowHandle))
-										al.Add(tb.MainWindowHandle);
+									if (tb.hwndParent.Equals(this.hwndParent))
+										al.Add(tb.hwndParent);
 								}
 							}
 							if (al.Count > 0)
