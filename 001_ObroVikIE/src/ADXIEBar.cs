@@ -1472,6 +1472,7 @@ namespace ObroVik.IE
 				try
 				{
 					if(ADXIEModule.CurrentInstance != null)
+					lock(ADXIEModule.CurrentInstance)
 					{
 						if(! ADXIEModule.CurrentInstance.ContainsKey(currentThread))
 						{

@@ -414,6 +414,7 @@ namespace ObroVik.IE
 				try
 				{
 					if (ADXIEModule.CurrentInstance != null)
+					lock (ADXIEModule.CurrentInstance)
 					{
 						int currentThreadId = Win32.GetCurrentThreadId();
 						// One module instance is kept per thread. It is created only the first
