@@ -147,7 +147,7 @@ namespace ObroVik.IE
                     {
                         // The low 16 bits hold x and the high 16 bits hold y; lParam 0x00C80064
                         // gives x 100, y 200.
-                        int x = (msg.lParam & 0xffff);
+                        int x = (short)(msg.lParam & 0xffff);
                         int y = (msg.lParam >> 16);
 
                         POINT pt = new POINT();
