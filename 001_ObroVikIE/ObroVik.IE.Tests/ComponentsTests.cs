@@ -2,6 +2,7 @@ using System;
 using System.ComponentModel;
 using System.Reflection;
 using System.Runtime.InteropServices;
+using System.Threading;
 using System.Windows.Forms;
 using ObroVik.IE;
 using Xunit;
@@ -16,11 +17,14 @@ namespace ObroVik.IE.Tests
 			public override IContainer GetContainer() { return Components; }
 		}
 
+		public class TestBar : ADXIEBar { }
+
 		/// <summary>A module whose InitializeComponent adds its components as the designer writes it.</summary>
 		public class TestModule : ADXIEModule
 		{
 			public readonly Container Components = new Container();
 			public ADXIEToolBarItem ToolBarItem;
+			public ADXIEBarItem BarItem;
 			public ADXIECommandItem Command;
 			public ADXIEContextMenuPopupItem Popup;
 			public ADXIEMenuItem SubItem;
@@ -35,6 +39,7 @@ namespace ObroVik.IE.Tests
 			private void InitializeComponent()
 			{
 				ToolBarItem = new ADXIEToolBarItem(Components);
+				BarItem = new ADXIEBarItem(Components);
 				Command = new ADXIECommandItem(Components);
 				Popup = new ADXIEContextMenuPopupItem(Components);
 				SubItem = new ADXIEMenuItem(Components);
@@ -47,7 +52,9 @@ namespace ObroVik.IE.Tests
 				Popup.Items.Add(SubItem);
 				CommandBar.CommandBarTag = "{7d5a2c1e-0b4f-4e8a-9c3d-2f6e1a8b5c40}";
 				CommandBar.Controls.Add(Button);
+				BarItem.BarType = typeof(TestBar).FullName;
 				ToolBars.Add(ToolBarItem);
+				Bars.Add(BarItem);
 				Commands.Add(Command);
 				ContextMenu.Add(Popup);
 			}
@@ -122,6 +129,56 @@ namespace ObroVik.IE.Tests
 				finally
 				{
 					ADXIEModule.CurrentInstance.Remove(m.ThreadID);
+				}
+			}
+		}
+
+		/// <summary>Runs find on another thread while this one holds busy's lock, as busy's own thread does inside its methods.</summary>
+		static IntPtr[] FindWhileLocked(object busy, Func<IntPtr[]> find)
+		{
+			lock (busy)
+			{
+				IntPtr[] found = null;
+				Thread thread = new Thread(() => found = find());
+				thread.Start();
+				Assert.True(thread.Join(TimeSpan.FromSeconds(60)), "FindNativeWindows waited for the lock of another thread's band");
+				return found;
+			}
+		}
+
+		// Two browser windows on separate threads: one asks for the process's bands while the other's band is inside its own lock.
+		[Fact]
+		public void FindNativeWindows_ProcessFilterDoesNotWaitForAnotherThreadsBand()
+		{
+			TestModule other = null;
+			TestToolbar otherToolbar = null;
+			TestBar otherBar = null;
+			Thread browserThread = new Thread(() =>
+			{
+				other = new TestModule();
+				ADXIEModule.CurrentInstance[other.ThreadID] = other;
+				otherToolbar = new TestToolbar();
+				otherBar = new TestBar();
+			});
+			browserThread.Start();
+			browserThread.Join();
+			using (TestModule m = new TestModule())
+			{
+				ADXIEModule.CurrentInstance[m.ThreadID] = m;
+				try
+				{
+					using (TestToolbar tb = new TestToolbar())
+					using (TestBar bar = new TestBar())
+					{
+						Assert.Equal(2, FindWhileLocked(otherToolbar, () => tb.FindNativeWindows(ADXIENativeWindowsFilter.nwfProcess)).Length);
+						Assert.Equal(2, FindWhileLocked(otherBar, () => bar.FindNativeWindows(ADXIENativeWindowsFilter.nwfProcess)).Length);
+					}
+				}
+				finally
+				{
+					ADXIEModule.CurrentInstance.Remove(m.ThreadID);
+					ADXIEModule.CurrentInstance.Remove(other.ThreadID);
+					other.Dispose();
 				}
 			}
 		}
