@@ -169,17 +169,17 @@ using System.Reflection;
           #region Window events
           if ((targets & ADXIEHTMLSupportedEvents.seWindow) == ADXIEHTMLSupportedEvents.seWindow)
           {
-            object pTmp = null;
+            object parentWindow = null;
             try
             {
-              // parentWindow is read late-bound. Any failure is swallowed and leaves pTmp null, so
+              // parentWindow is read late-bound. Any failure is swallowed and leaves it null, so
               // window events are then skipped silently instead of failing the whole connect.
-              pTmp = htmlDocument.GetType().InvokeMember("parentWindow", BindingFlags.GetProperty, null, htmlDocument, new Object[] {});
+              parentWindow = htmlDocument.GetType().InvokeMember("parentWindow", BindingFlags.GetProperty, null, htmlDocument, new Object[] {});
             }
             catch
             {}
-            if (pTmp != null)
-              window.ConnectTo(pTmp);
+            if (parentWindow != null)
+              window.ConnectTo(parentWindow);
           }
           #endregion
 
@@ -193,18 +193,18 @@ using System.Reflection;
           {
 
             IEnumerator pEnumerator = null;
-            object pTmpAll = null;
+            object allElements = null;
             try
             {
               // "all" is read late-bound and enumerated through its GetEnumerator member. If the
               // result is not an IEnumerator, no element is connected, but the collection is still
               // released in the finally block.
-              pTmpAll = htmlDocument.GetType().InvokeMember("all", BindingFlags.GetProperty, null, htmlDocument, new Object[] {});
-              pEnumerator = pTmpAll.GetType().InvokeMember("GetEnumerator", BindingFlags.InvokeMethod, null, pTmpAll, new Object[] { }) as IEnumerator;
+              allElements = htmlDocument.GetType().InvokeMember("all", BindingFlags.GetProperty, null, htmlDocument, new Object[] {});
+              pEnumerator = allElements.GetType().InvokeMember("GetEnumerator", BindingFlags.InvokeMethod, null, allElements, new Object[] { }) as IEnumerator;
               if (pEnumerator != null)
               {
                 bool bConnected;
-                object pTmpItem = null;
+                object element = null;
 
                 // Visits every element of the page once. Elements added to the page after this
                 // pass are not connected.
@@ -214,16 +214,16 @@ using System.Reflection;
                   // no helper took, including kinds whose flag is not in targets and kinds not
                   // listed here.
                   bConnected = false;
-                  pTmpItem = pEnumerator.Current;
+                  element = pEnumerator.Current;
                   try
                   {
                     // The chain of interface tests runs in a fixed order, and the first match
                     // wins. An element that implements several of these interfaces is handled only
                     // under the earliest one, so reordering the branches changes which sink it
                     // gets.
-                    if (pTmpItem != null)
+                    if (element != null)
                     {
-                      if (pTmpItem is IHTMLAnchorElement)
+                      if (element is IHTMLAnchorElement)
                       {
                         if ((targets & ADXIEHTMLSupportedEvents.seAnchors) == ADXIEHTMLSupportedEvents.seAnchors)
                         {
@@ -232,560 +232,560 @@ using System.Reflection;
                           // a GCHandle under the same key in both lists. ConnectTo then adds this
                           // element to that helper, and its result decides whether the element
                           // wrapper is kept or released.
-                          ADXIEHTMLEvents_BaseLogic connectForm = null;
+                          ADXIEHTMLEvents_BaseLogic elementSink = null;
                           if (helpers.ContainsKey("Anchor"))
-                              connectForm = helpers["Anchor"];
+                              elementSink = helpers["Anchor"];
                             else
                             {
-                              connectForm = new HTMLAnchorEvents_SinkHelper(this.module, this);
-                              helpers.Add("Anchor", connectForm);
-                              handles.Add("Anchor", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLAnchorEvents_SinkHelper(this.module, this);
+                              helpers.Add("Anchor", elementSink);
+                              handles.Add("Anchor", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLAreaElement) {
+                        } else if (element is IHTMLAreaElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seArea) == ADXIEHTMLSupportedEvents.seArea)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Area"))
-                              connectForm = helpers["Area"];
+                              elementSink = helpers["Area"];
                             else
                             {
-                              connectForm = new HTMLAreaElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Area", connectForm);
-                              handles.Add("Area", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLAreaElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Area", elementSink);
+                              handles.Add("Area", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLButtonElement) {
+                        } else if (element is IHTMLButtonElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seButton) == ADXIEHTMLSupportedEvents.seButton)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Button"))
-                              connectForm = helpers["Button"];
+                              elementSink = helpers["Button"];
                             else
                             {
-                              connectForm = new HTMLButtonEvents_SinkHelper(this.module, this);
-                              helpers.Add("Button", connectForm);
-                              handles.Add("Button", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLButtonEvents_SinkHelper(this.module, this);
+                              helpers.Add("Button", elementSink);
+                              handles.Add("Button", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLFrameElement) {
+                        } else if (element is IHTMLFrameElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seFrame) == ADXIEHTMLSupportedEvents.seFrame)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Frame"))
-                              connectForm = helpers["Frame"];
+                              elementSink = helpers["Frame"];
                             else
                             {
                               // Frame, FrameSet, TableRow and Embed use the same helper type but
                               // separate keys, so each of them gets its own helper instance.
-                              connectForm = new HTMLControlElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Frame", connectForm);
-                              handles.Add("Frame", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLControlElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Frame", elementSink);
+                              handles.Add("Frame", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLFrameSetElement) {
+                        } else if (element is IHTMLFrameSetElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seFrameSet) == ADXIEHTMLSupportedEvents.seFrameSet)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("FrameSet"))
-                              connectForm = helpers["FrameSet"];
+                              elementSink = helpers["FrameSet"];
                             else
                             {
-                              connectForm = new HTMLControlElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("FrameSet", connectForm);
-                              handles.Add("FrameSet", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLControlElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("FrameSet", elementSink);
+                              handles.Add("FrameSet", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLFormElement) {
+                        } else if (element is IHTMLFormElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seForm) == ADXIEHTMLSupportedEvents.seForm)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Form"))
-                              connectForm = helpers["Form"];
+                              elementSink = helpers["Form"];
                             else
                             {
-                              connectForm = new HTMLFormElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Form", connectForm);
-                              handles.Add("Form", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLFormElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Form", elementSink);
+                              handles.Add("Form", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLImgElement) {
+                        } else if (element is IHTMLImgElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seImage) == ADXIEHTMLSupportedEvents.seImage)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Img"))
-                              connectForm = helpers["Img"];
+                              elementSink = helpers["Img"];
                             else
                             {
-                              connectForm = new HTMLImgElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Img", connectForm);
-                              handles.Add("Img", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLImgElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Img", elementSink);
+                              handles.Add("Img", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLInputButtonElement) {
+                        } else if (element is IHTMLInputButtonElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seInputButton) == ADXIEHTMLSupportedEvents.seInputButton)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("InputButton"))
-                              connectForm = helpers["InputButton"];
+                              elementSink = helpers["InputButton"];
                             else
                             {
                               // Input buttons share the helper type used for Button elements, but
                               // not the instance, because the key is different.
-                              connectForm = new HTMLButtonEvents_SinkHelper(this.module, this);
-                              helpers.Add("InputButton", connectForm);
-                              handles.Add("InputButton", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLButtonEvents_SinkHelper(this.module, this);
+                              helpers.Add("InputButton", elementSink);
+                              handles.Add("InputButton", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLInputFileElement) {
+                        } else if (element is IHTMLInputFileElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seInputFile) == ADXIEHTMLSupportedEvents.seInputFile)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("InputFile"))
-                              connectForm = helpers["InputFile"];
+                              elementSink = helpers["InputFile"];
                             else
                             {
-                              connectForm = new HTMLInputFileElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("InputFile", connectForm);
-                              handles.Add("InputFile", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLInputFileElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("InputFile", elementSink);
+                              handles.Add("InputFile", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLInputImage) {
+                        } else if (element is IHTMLInputImage) {
                           if ((targets & ADXIEHTMLSupportedEvents.seInputImage) == ADXIEHTMLSupportedEvents.seInputImage)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("InputImage"))
-                              connectForm = helpers["InputImage"];
+                              elementSink = helpers["InputImage"];
                             else
                             {
-                              connectForm = new HTMLInputImageEvents_SinkHelper(this.module, this);
-                              helpers.Add("InputImage", connectForm);
-                              handles.Add("InputImage", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLInputImageEvents_SinkHelper(this.module, this);
+                              helpers.Add("InputImage", elementSink);
+                              handles.Add("InputImage", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLInputTextElement) {
+                        } else if (element is IHTMLInputTextElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seInputText) == ADXIEHTMLSupportedEvents.seInputText)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("InputText"))
-                              connectForm = helpers["InputText"];
+                              elementSink = helpers["InputText"];
                             else
                             {
-                              connectForm = new HTMLInputTextElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("InputText", connectForm);
-                              handles.Add("InputText", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLInputTextElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("InputText", elementSink);
+                              handles.Add("InputText", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLLabelElement) {
+                        } else if (element is IHTMLLabelElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seLabel) == ADXIEHTMLSupportedEvents.seLabel)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Label"))
-                              connectForm = helpers["Label"];
+                              elementSink = helpers["Label"];
                             else
                             {
-                              connectForm = new HTMLLabelEvents_SinkHelper(this.module, this);
-                              helpers.Add("Label", connectForm);
-                              handles.Add("Label", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLLabelEvents_SinkHelper(this.module, this);
+                              helpers.Add("Label", elementSink);
+                              handles.Add("Label", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLLinkElement) {
+                        } else if (element is IHTMLLinkElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seLink) == ADXIEHTMLSupportedEvents.seLink)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Link"))
-                              connectForm = helpers["Link"];
+                              elementSink = helpers["Link"];
                             else
                             {
-                              connectForm = new HTMLLinkElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Link", connectForm);
-                              handles.Add("Link", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLLinkElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Link", elementSink);
+                              handles.Add("Link", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLListElement) {
+                        } else if (element is IHTMLListElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seList) == ADXIEHTMLSupportedEvents.seList)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("List"))
-                              connectForm = helpers["List"];
+                              elementSink = helpers["List"];
                             else
                             {
                               // Several kinds with no dedicated helper fall back to the generic
                               // element helper, each under its own key. These are List, Option,
                               // Para, Param, Phrase, TableCol, Title, TableSection, Font, Block
                               // and BR.
-                              connectForm = new HTMLElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("List", connectForm);
-                              handles.Add("List", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("List", elementSink);
+                              handles.Add("List", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLMapElement) {
+                        } else if (element is IHTMLMapElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seMap) == ADXIEHTMLSupportedEvents.seMap)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Map"))
-                              connectForm = helpers["Map"];
+                              elementSink = helpers["Map"];
                             else
                             {
-                              connectForm = new HTMLMapElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Map", connectForm);
-                              handles.Add("Map", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLMapElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Map", elementSink);
+                              handles.Add("Map", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLMarqueeElement) {
+                        } else if (element is IHTMLMarqueeElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seMarquee) == ADXIEHTMLSupportedEvents.seMarquee)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Marquee"))
-                              connectForm = helpers["Marquee"];
+                              elementSink = helpers["Marquee"];
                             else
                             {
-                              connectForm = new HTMLMarqueeElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Marquee", connectForm);
-                              handles.Add("Marquee", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLMarqueeElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Marquee", elementSink);
+                              handles.Add("Marquee", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLObjectElement) {
+                        } else if (element is IHTMLObjectElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seObject) == ADXIEHTMLSupportedEvents.seObject)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Object"))
-                              connectForm = helpers["Object"];
+                              elementSink = helpers["Object"];
                             else
                             {
-                              connectForm = new HTMLObjectElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Object", connectForm);
-                              handles.Add("Object", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLObjectElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Object", elementSink);
+                              handles.Add("Object", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLOptionButtonElement) {
+                        } else if (element is IHTMLOptionButtonElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seOptionButton) == ADXIEHTMLSupportedEvents.seOptionButton)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("OptionButton"))
-                              connectForm = helpers["OptionButton"];
+                              elementSink = helpers["OptionButton"];
                             else
                             {
-                              connectForm = new HTMLOptionButtonElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("OptionButton", connectForm);
-                              handles.Add("OptionButton", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLOptionButtonElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("OptionButton", elementSink);
+                              handles.Add("OptionButton", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLOptionElement) {
+                        } else if (element is IHTMLOptionElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seOption) == ADXIEHTMLSupportedEvents.seOption)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Option"))
-                              connectForm = helpers["Option"];
+                              elementSink = helpers["Option"];
                             else
                             {
-                              connectForm = new HTMLElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Option", connectForm);
-                              handles.Add("Option", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Option", elementSink);
+                              handles.Add("Option", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLParaElement) {
+                        } else if (element is IHTMLParaElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.sePara) == ADXIEHTMLSupportedEvents.sePara)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Para"))
-                              connectForm = helpers["Para"];
+                              elementSink = helpers["Para"];
                             else
                             {
-                              connectForm = new HTMLElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Para", connectForm);
-                              handles.Add("Para", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Para", elementSink);
+                              handles.Add("Para", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLParamElement) {
+                        } else if (element is IHTMLParamElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seParam) == ADXIEHTMLSupportedEvents.seParam)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Param"))
-                              connectForm = helpers["Param"];
+                              elementSink = helpers["Param"];
                             else
                             {
-                              connectForm = new HTMLElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Param", connectForm);
-                              handles.Add("Param", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Param", elementSink);
+                              handles.Add("Param", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLPhraseElement) {
+                        } else if (element is IHTMLPhraseElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.sePhrase) == ADXIEHTMLSupportedEvents.sePhrase)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Phrase"))
-                              connectForm = helpers["Phrase"];
+                              elementSink = helpers["Phrase"];
                             else
                             {
-                              connectForm = new HTMLElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Phrase", connectForm);
-                              handles.Add("Phrase", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Phrase", elementSink);
+                              handles.Add("Phrase", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLScriptElement) {
+                        } else if (element is IHTMLScriptElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seScript) == ADXIEHTMLSupportedEvents.seScript)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Script"))
-                              connectForm = helpers["Script"];
+                              elementSink = helpers["Script"];
                             else
                             {
-                              connectForm = new HTMLScriptElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Script", connectForm);
-                              handles.Add("Script", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLScriptElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Script", elementSink);
+                              handles.Add("Script", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLSelectElement) {
+                        } else if (element is IHTMLSelectElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seSelect) == ADXIEHTMLSupportedEvents.seSelect)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Select"))
-                              connectForm = helpers["Select"];
+                              elementSink = helpers["Select"];
                             else
                             {
-                              connectForm = new HTMLSelectElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Select", connectForm);
-                              handles.Add("Select", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLSelectElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Select", elementSink);
+                              handles.Add("Select", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLStyleElement) {
+                        } else if (element is IHTMLStyleElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seStyle) == ADXIEHTMLSupportedEvents.seStyle)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Style"))
-                              connectForm = helpers["Style"];
+                              elementSink = helpers["Style"];
                             else
                             {
-                              connectForm = new HTMLStyleElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Style", connectForm);
-                              handles.Add("Style", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLStyleElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Style", elementSink);
+                              handles.Add("Style", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLTable) {
+                        } else if (element is IHTMLTable) {
                           if ((targets & ADXIEHTMLSupportedEvents.seTable) == ADXIEHTMLSupportedEvents.seTable)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Table"))
-                              connectForm = helpers["Table"];
+                              elementSink = helpers["Table"];
                             else
                             {
-                              connectForm = new HTMLTableEvents_SinkHelper(this.module, this);
-                              helpers.Add("Table", connectForm);
-                              handles.Add("Table", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLTableEvents_SinkHelper(this.module, this);
+                              helpers.Add("Table", elementSink);
+                              handles.Add("Table", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLTableCaption) {
+                        } else if (element is IHTMLTableCaption) {
                           if ((targets & ADXIEHTMLSupportedEvents.seTableCaption) == ADXIEHTMLSupportedEvents.seTableCaption)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("TableCaption"))
-                              connectForm = helpers["TableCaption"];
+                              elementSink = helpers["TableCaption"];
                             else
                             {
                               // TableCaption, TableCell, Body and FieldSet use the text-container
                               // helper type, each under its own key.
-                              connectForm = new HTMLTextContainerEvents_SinkHelper(this.module, this);
-                              helpers.Add("TableCaption", connectForm);
-                              handles.Add("TableCaption", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLTextContainerEvents_SinkHelper(this.module, this);
+                              helpers.Add("TableCaption", elementSink);
+                              handles.Add("TableCaption", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLTableCell) {
+                        } else if (element is IHTMLTableCell) {
                           if ((targets & ADXIEHTMLSupportedEvents.seTableCell) == ADXIEHTMLSupportedEvents.seTableCell)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("TableCell"))
-                              connectForm = helpers["TableCell"];
+                              elementSink = helpers["TableCell"];
                             else
                             {
-                              connectForm = new HTMLTextContainerEvents_SinkHelper(this.module, this);
-                              helpers.Add("TableCell", connectForm);
-                              handles.Add("TableCell", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLTextContainerEvents_SinkHelper(this.module, this);
+                              helpers.Add("TableCell", elementSink);
+                              handles.Add("TableCell", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLTableCol) {
+                        } else if (element is IHTMLTableCol) {
                           if ((targets & ADXIEHTMLSupportedEvents.seTableCol) == ADXIEHTMLSupportedEvents.seTableCol)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("TableCol"))
-                              connectForm = helpers["TableCol"];
+                              elementSink = helpers["TableCol"];
                             else
                             {
-                              connectForm = new HTMLElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("TableCol", connectForm);
-                              handles.Add("TableCol", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("TableCol", elementSink);
+                              handles.Add("TableCol", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLTextAreaElement) {
+                        } else if (element is IHTMLTextAreaElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seTextArea) == ADXIEHTMLSupportedEvents.seTextArea)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("TextArea"))
-                              connectForm = helpers["TextArea"];
+                              elementSink = helpers["TextArea"];
                             else
                             {
                               // TextArea uses the same helper type as input text, so the two raise
                               // the same set of events.
-                              connectForm = new HTMLInputTextElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("TextArea", connectForm);
-                              handles.Add("TextArea", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLInputTextElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("TextArea", elementSink);
+                              handles.Add("TextArea", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLTitleElement) {
+                        } else if (element is IHTMLTitleElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seTitle) == ADXIEHTMLSupportedEvents.seTitle)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Title"))
-                              connectForm = helpers["Title"];
+                              elementSink = helpers["Title"];
                             else
                             {
-                              connectForm = new HTMLElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Title", connectForm);
-                              handles.Add("Title", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Title", elementSink);
+                              handles.Add("Title", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLTableRow) {
+                        } else if (element is IHTMLTableRow) {
                           if ((targets & ADXIEHTMLSupportedEvents.seTableRow) == ADXIEHTMLSupportedEvents.seTableRow)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("TableRow"))
-                              connectForm = helpers["TableRow"];
+                              elementSink = helpers["TableRow"];
                             else
                             {
-                              connectForm = new HTMLControlElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("TableRow", connectForm);
-                              handles.Add("TableRow", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLControlElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("TableRow", elementSink);
+                              handles.Add("TableRow", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLTableSection) {
+                        } else if (element is IHTMLTableSection) {
                           if ((targets & ADXIEHTMLSupportedEvents.seTableSection) == ADXIEHTMLSupportedEvents.seTableSection)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("TableSection"))
-                              connectForm = helpers["TableSection"];
+                              elementSink = helpers["TableSection"];
                             else
                             {
-                              connectForm = new HTMLElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("TableSection", connectForm);
-                              handles.Add("TableSection", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("TableSection", elementSink);
+                              handles.Add("TableSection", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLBodyElement) {
+                        } else if (element is IHTMLBodyElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seBody) == ADXIEHTMLSupportedEvents.seBody)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Body"))
-                              connectForm = helpers["Body"];
+                              elementSink = helpers["Body"];
                             else
                             {
-                              connectForm = new HTMLTextContainerEvents_SinkHelper(this.module, this);
-                              helpers.Add("Body", connectForm);
-                              handles.Add("Body", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLTextContainerEvents_SinkHelper(this.module, this);
+                              helpers.Add("Body", elementSink);
+                              handles.Add("Body", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLFieldSetElement) {
+                        } else if (element is IHTMLFieldSetElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seFieldSet) == ADXIEHTMLSupportedEvents.seFieldSet)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("FieldSet"))
-                              connectForm = helpers["FieldSet"];
+                              elementSink = helpers["FieldSet"];
                             else
                             {
-                              connectForm = new HTMLTextContainerEvents_SinkHelper(this.module, this);
-                              helpers.Add("FieldSet", connectForm);
-                              handles.Add("FieldSet", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLTextContainerEvents_SinkHelper(this.module, this);
+                              helpers.Add("FieldSet", elementSink);
+                              handles.Add("FieldSet", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLFontElement) {
+                        } else if (element is IHTMLFontElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seFont) == ADXIEHTMLSupportedEvents.seFont)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Font"))
-                              connectForm = helpers["Font"];
+                              elementSink = helpers["Font"];
                             else
                             {
-                              connectForm = new HTMLElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Font", connectForm);
-                              handles.Add("Font", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Font", elementSink);
+                              handles.Add("Font", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLEmbedElement) {
+                        } else if (element is IHTMLEmbedElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seEmbed) == ADXIEHTMLSupportedEvents.seEmbed)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Embed"))
-                              connectForm = helpers["Embed"];
+                              elementSink = helpers["Embed"];
                             else
                             {
-                              connectForm = new HTMLControlElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Embed", connectForm);
-                              handles.Add("Embed", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLControlElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Embed", elementSink);
+                              handles.Add("Embed", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLBlockElement) {
+                        } else if (element is IHTMLBlockElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seBlock) == ADXIEHTMLSupportedEvents.seBlock)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("Block"))
-                              connectForm = helpers["Block"];
+                              elementSink = helpers["Block"];
                             else
                             {
-                              connectForm = new HTMLElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("Block", connectForm);
-                              handles.Add("Block", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("Block", elementSink);
+                              handles.Add("Block", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
-                        } else if (pTmpItem is IHTMLBRElement) {
+                        } else if (element is IHTMLBRElement) {
                           if ((targets & ADXIEHTMLSupportedEvents.seBR) == ADXIEHTMLSupportedEvents.seBR)
                           {
-                            ADXIEHTMLEvents_BaseLogic connectForm = null;
+                            ADXIEHTMLEvents_BaseLogic elementSink = null;
                             if (helpers.ContainsKey("BR"))
-                              connectForm = helpers["BR"];
+                              elementSink = helpers["BR"];
                             else
                             {
-                              connectForm = new HTMLElementEvents_SinkHelper(this.module, this);
-                              helpers.Add("BR", connectForm);
-                              handles.Add("BR", GCHandle.Alloc(connectForm));
+                              elementSink = new HTMLElementEvents_SinkHelper(this.module, this);
+                              helpers.Add("BR", elementSink);
+                              handles.Add("BR", GCHandle.Alloc(elementSink));
                             }
-                            bConnected = connectForm.ConnectTo(pTmpItem);
+                            bConnected = elementSink.ConnectTo(element);
                           }
                         }
                       }
@@ -794,8 +794,8 @@ using System.Reflection;
                       // An element that a helper accepted stays referenced by that helper. Every
                       // other element is released right away, so no wrapper is left open for
                       // elements that were skipped or whose connect failed.
-                      if ((pTmpItem != null) && (!bConnected))
-                        Marshal.ReleaseComObject(pTmpItem);
+                      if ((element != null) && (!bConnected))
+                        Marshal.ReleaseComObject(element);
                     }
                   }
                 }
@@ -805,20 +805,18 @@ using System.Reflection;
                 // non-public field. If that field is not present, this step is skipped; if reading
                 // or releasing the value fails, the error is swallowed.
                 if (pEnumerator != null) {
-                  Type enumType = pEnumerator.GetType();
-                  FieldInfo pEnumVariantObj = enumType.GetField("m_pEnumVariantObj", BindingFlags.Instance | BindingFlags.NonPublic);
-                  if (pEnumVariantObj != null) {
+                  FieldInfo enumVariantField = pEnumerator.GetType().GetField("m_pEnumVariantObj", BindingFlags.Instance | BindingFlags.NonPublic);
+                  if (enumVariantField != null) {
                     try {
-                      object pEnumVariantObjValue = pEnumVariantObj.GetValue(pEnumerator);
-                      Marshal.ReleaseComObject(pEnumVariantObjValue);
+                      Marshal.ReleaseComObject(enumVariantField.GetValue(pEnumerator));
                     }
                     catch {}
                   }
                 }
                 // Released only after the walk has finished, because the enumerator reads from
                 // this collection.
-                if (pTmpAll != null)
-                  Marshal.ReleaseComObject(pTmpAll);
+                if (allElements != null)
+                  Marshal.ReleaseComObject(allElements);
               }
             }
           #endregion
