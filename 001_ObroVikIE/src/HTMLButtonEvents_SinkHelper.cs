@@ -1,11 +1,10 @@
 using System;
 using System.Runtime.InteropServices;
-using ADDIN = ObroVik.IE;
 using ObroVik.IE;
 
 namespace ObroVik.IE
 {
-	#region _HTMLButtonEvents_SinkHelper
+	#region HTMLButtonEvents_SinkHelper
 
 	/// <summary>
 	/// Event sink for the button events raised by the page. ClassInterfaceType.None means no class
@@ -19,7 +18,7 @@ namespace ObroVik.IE
 		/// The module receives error reports and the wrapper receives every event. The base class
 		/// keeps both, and each handler below reads them.
 		/// </summary>
-		internal HTMLButtonEvents_SinkHelper (ADDIN.ADXIEModule module, ADDIN.ADXIEHTMLEvents wrapper) :
+		internal HTMLButtonEvents_SinkHelper (ADXIEModule module, ADXIEHTMLEvents wrapper) :
 			base (module, wrapper)
 		{
 		}

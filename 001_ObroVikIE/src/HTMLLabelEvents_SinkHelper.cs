@@ -4,7 +4,7 @@ using System.Runtime.InteropServices;
 
 namespace ObroVik.IE
 {
-	#region HTMLLabelEvents_SinkHelper_9debe60adc92464d9752125d36ef2f1b_7
+	#region HTMLLabelEvents_SinkHelper
 	/// <summary>
 	/// With ClassInterfaceType.None, no class interface is generated. COM callers reach this object
 	/// only through IHTMLLabelEvents2, whose members are all implemented explicitly below, so none
@@ -1266,5 +1266,5 @@ namespace ObroVik.IE
 
 		#endregion
 	}
-	#endregion HTMLLabelEvents_SinkHelper_9debe60adc92464d9752125d36ef2f1b_7
+	#endregion HTMLLabelEvents_SinkHelper
 }

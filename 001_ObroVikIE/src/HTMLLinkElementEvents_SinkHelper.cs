@@ -29,12 +29,12 @@ namespace ObroVik.IE {
 				try {
 					// A new args object is created for each event, so a Cancel set while handling
 					// one event never carries over to the next.
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnHelp(pEvtObj, EventArgs);
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnHelp(pEvtObj, eventArgs);
 					// This return value is computed before the finally block runs, so Cancel is
 					// read while pEvtObj is still live. Only after that is the event object
 					// released.
-					return !EventArgs.Cancel;
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					// The exception is handed to the module instead of being rethrown. If it
@@ -62,9 +62,9 @@ namespace ObroVik.IE {
 			/// </summary>
 			bool IHTMLLinkElementEvents2.onclick(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnClick(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnClick(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -77,9 +77,9 @@ namespace ObroVik.IE {
 
 			bool IHTMLLinkElementEvents2.ondblclick(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnDblClick(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnDblClick(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -92,9 +92,9 @@ namespace ObroVik.IE {
 
 			bool IHTMLLinkElementEvents2.onkeypress(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnKeyPress(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnKeyPress(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -201,9 +201,9 @@ namespace ObroVik.IE {
 			/// </summary>
 			bool IHTMLLinkElementEvents2.onselectstart(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnSelectStart(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnSelectStart(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -232,9 +232,9 @@ namespace ObroVik.IE {
 			/// </summary>
 			bool IHTMLLinkElementEvents2.ondragstart(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnDragStart(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnDragStart(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -247,9 +247,9 @@ namespace ObroVik.IE {
 
 			bool IHTMLLinkElementEvents2.onbeforeupdate(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnBeforeUpdate(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnBeforeUpdate(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -274,9 +274,9 @@ namespace ObroVik.IE {
 
 			bool IHTMLLinkElementEvents2.onerrorupdate(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnErrorUpdate(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnErrorUpdate(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -289,9 +289,9 @@ namespace ObroVik.IE {
 
 			bool IHTMLLinkElementEvents2.onrowexit(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnRowExit(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnRowExit(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -428,9 +428,9 @@ namespace ObroVik.IE {
 			/// </summary>
 			bool IHTMLLinkElementEvents2.ondrag(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnDrag(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnDrag(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -459,9 +459,9 @@ namespace ObroVik.IE {
 			/// </summary>
 			bool IHTMLLinkElementEvents2.ondragenter(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnDragEnter(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnDragEnter(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -478,9 +478,9 @@ namespace ObroVik.IE {
 			/// </summary>
 			bool IHTMLLinkElementEvents2.ondragover(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnDragOver(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnDragOver(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -509,9 +509,9 @@ namespace ObroVik.IE {
 			/// </summary>
 			bool IHTMLLinkElementEvents2.ondrop(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnDrop(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnDrop(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -529,9 +529,9 @@ namespace ObroVik.IE {
 			/// </summary>
 			bool IHTMLLinkElementEvents2.onbeforecut(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnBeforeCut(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnBeforeCut(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -544,9 +544,9 @@ namespace ObroVik.IE {
 
 			bool IHTMLLinkElementEvents2.oncut(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnCut(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnCut(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -559,9 +559,9 @@ namespace ObroVik.IE {
 
 			bool IHTMLLinkElementEvents2.onbeforecopy(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnBeforeCopy(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnBeforeCopy(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -574,9 +574,9 @@ namespace ObroVik.IE {
 
 			bool IHTMLLinkElementEvents2.oncopy(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnCopy(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnCopy(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -589,9 +589,9 @@ namespace ObroVik.IE {
 
 			bool IHTMLLinkElementEvents2.onbeforepaste(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnBeforePaste(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnBeforePaste(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -604,9 +604,9 @@ namespace ObroVik.IE {
 
 			bool IHTMLLinkElementEvents2.onpaste(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnPaste(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnPaste(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -623,9 +623,9 @@ namespace ObroVik.IE {
 			/// </summary>
 			bool IHTMLLinkElementEvents2.oncontextmenu(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnContextMenu(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnContextMenu(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -762,9 +762,9 @@ namespace ObroVik.IE {
 			/// </summary>
 			bool IHTMLLinkElementEvents2.onbeforedeactivate(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnBeforeDeactivate(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnBeforeDeactivate(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -781,9 +781,9 @@ namespace ObroVik.IE {
 			/// </summary>
 			bool IHTMLLinkElementEvents2.onbeforeactivate(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnBeforeActivate(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnBeforeActivate(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -836,9 +836,9 @@ namespace ObroVik.IE {
 			/// </summary>
 			bool IHTMLLinkElementEvents2.oncontrolselect(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnControlSelect(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnControlSelect(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -855,9 +855,9 @@ namespace ObroVik.IE {
 			/// </summary>
 			bool IHTMLLinkElementEvents2.onmovestart(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnMoveStart(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnMoveStart(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -886,9 +886,9 @@ namespace ObroVik.IE {
 			/// </summary>
 			bool IHTMLLinkElementEvents2.onresizestart(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnResizeStart(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnResizeStart(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
@@ -918,9 +918,9 @@ namespace ObroVik.IE {
 			/// </summary>
 			bool IHTMLLinkElementEvents2.onmousewheel(object pEvtObj) {
 				try {
-					OBDELIXCancelEventArgs EventArgs = new OBDELIXCancelEventArgs();
-					this.wrapper.OnMouseWheel(pEvtObj, EventArgs);
-					return !EventArgs.Cancel;
+					OBDELIXCancelEventArgs eventArgs = new OBDELIXCancelEventArgs();
+					this.wrapper.OnMouseWheel(pEvtObj, eventArgs);
+					return !eventArgs.Cancel;
 				}
 				catch(System.Exception ex) {
 					this.module.DoError(this, ADXIEExternalException.Wrap(ex));
