@@ -114,7 +114,7 @@ Public Class IEModule
     Private Sub EasyTHIX_OnClick(ByVal sender As Object, ByVal htmlDoc As Object) Handles EasyTHIX.OnClick
         ' This is a plain substring test on the whole URL, so the site name may appear
         ' anywhere in it.
-        If Not IEApp.LocationURL.ToString.Contains("easynews.com") Then
+        If Not IEApp.LocationURL.Contains("easynews.com") Then
             Message("EasyTHIX only works on EasyNews.com.", MsgBoxStyle.Information)
             System.Diagnostics.Process.Start("iexplore", "www.thumbgallery.example")
             Exit Sub
@@ -127,7 +127,7 @@ Public Class IEModule
         If ImageLoadedOnline Then
             Exit Sub
         End If
-        Dim img As IHTMLElement
+        Dim anchor As IHTMLElement
         Dim FoundStart, FoundEnd, NumPages, Counter As Integer
         Dim NextCounter, PrevCounter As Integer
         ' This local form shadows the WaitForm field for the rest of the method. Closing it
@@ -136,27 +136,27 @@ Public Class IEModule
         Dim WaitForm As New WaitForm
         WaitForm.Show()
         WaitForm.TopMost = True
-        Dim imgs As IHTMLElementCollection = HTMLDocumentObj.getElementsByTagName("a")
+        Dim anchors As IHTMLElementCollection = HTMLDocumentObj.getElementsByTagName("a")
         AllImagesCounter = 0
-        For Each img In imgs
+        For Each anchor In anchors
             Application.DoEvents()
             If Not WaitForm.Visible Then Exit Sub
             Try
                 ' Anchors whose href cannot be read as a string are skipped by the catch.
-                Dim zonx As String = img.getAttribute("href", 0).ToString
+                Dim href As String = anchor.getAttribute("href", 0).ToString
                 ' The test is case-sensitive, so ".JPG" links are skipped, and ".jpg" may
                 ' appear anywhere in the URL, including a query string. IsWebAddress keeps
                 ' only absolute http and https addresses.
-                If zonx.Contains(".jpg") AndAlso IsWebAddress(zonx) Then
+                If href.Contains(".jpg") AndAlso IsWebAddress(href) Then
                     AllImagesCounter = AllImagesCounter + 1 'one loop per image showing in a search
                     ' Grows the array by one slot per match and keeps the earlier entries.
                     ReDim Preserve AllImagesBig(AllImagesCounter)
-                    AllImagesBig(AllImagesCounter) = zonx
+                    AllImagesBig(AllImagesCounter) = href
                 End If
             Catch ex As Exception
                 'No href element
             End Try
-        Next img
+        Next anchor
         'AllImagesSmall() duplicates the array AllImagesBig, with "th-" inserted to create thumbnail names e.g. some.jpg --> th-some.jpg
         ReDim AllImagesSmall(AllImagesCounter)
         For Counter = 1 To AllImagesCounter
@@ -413,7 +413,7 @@ Public Class IEModule
         NavInProgress = False
         ' Only pages whose location contains the site name update ImageLoadedOnline; elsewhere
         ' it keeps its last value.
-        If IEApp.LocationURL.ToString.Contains("easynews.com") Then
+        If IEApp.LocationURL.Contains("easynews.com") Then
             ' URLs shorter than 5 characters leave ImageLoadedOnline unchanged. The "jpg" test
             ' is case-sensitive on the last three characters.
             If url.Length < 5 Then Exit Sub
