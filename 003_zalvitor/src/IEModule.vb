@@ -36,7 +36,7 @@ Public Class IEModule
         '
         Me.ZalviTorToolbar.LoadAtStartup = True
         Me.ZalviTorToolbar.MenuText = "ZalviTor"
-        Me.ZalviTorToolbar.Position = CType(1, ObroVik.IE.ADXIEToolBarPosition)
+        Me.ZalviTorToolbar.Position = ObroVik.IE.ADXIEToolBarPosition.tbpAny
         Me.ZalviTorToolbar.ToolBarType = "zalvitor.ToolBar"
         '
         'ieModule
