@@ -235,7 +235,7 @@ namespace ObroVik.IE
 
 		/// <summary>
 		/// The add half of the explicit interface events (same scheme as
-		/// ObroVik.IE_16_net4.2.127.cs): one helper per handler, advised at once when the
+		/// ADXIEModule.InterfaceEvents.cs): one helper per handler, advised at once when the
 		/// connection point is known, otherwise later by InitEvents.
 		/// </summary>
 		private void AddSinkHelper(ADXIEWebBrowserEvents2_SinkHelper helper)
