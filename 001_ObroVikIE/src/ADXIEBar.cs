@@ -1113,7 +1113,7 @@ namespace ObroVik.IE
 					// The two values tested as messages below are tested here as the
 					// WM_PARENTNOTIFY wParam too, so the same events in a child window also raise
 					// GotFocus on the bar.
-					if(((int)(IntPtr)m.WParam == 513) || ((int)(IntPtr)m.WParam == 516)) 
+					if(((int)m.WParam == 513) || ((int)m.WParam == 516)) 
 					{
 						this.InvokeGotFocus(this, EventArgs.Empty);
 					}

@@ -181,7 +181,7 @@ namespace ObroVik.IE
 					// The GUID part is added only while the total plus 100 still fits in a short,
 					// leaving headroom above the base for the button offsets. Otherwise the base
 					// stays the public-key sum alone.
-					if((this.tokenSum + guidToken + 100) <= (int)short.MaxValue)
+					if((this.tokenSum + guidToken + 100) <= short.MaxValue)
 					{
 						this.tokenSum += guidToken;
 					}

@@ -465,7 +465,7 @@ namespace ObroVik.IE{
                         if (this.menuItemsList.ContainsKey(itemId))
                         {
                             bResult = true;
-                            object obj = (object)this.menuItemsList[itemId];
+                            object obj = this.menuItemsList[itemId];
                             // The list holds only this item, so this check passes whenever the id
                             // is found.
                             if (obj.Equals(this))

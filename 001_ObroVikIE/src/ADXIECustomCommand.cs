@@ -200,7 +200,7 @@ namespace ObroVik.IE
                         {
                             // The window table is keyed by the module's main window handle as an
                             // int, and is locked while it is read.
-                            MainThreadWindows win = MainThreadWindows.CurrentInstance[((IntPtr)(ieModule.MainWindowHandle)).ToInt32()] as MainThreadWindows;
+                            MainThreadWindows win = MainThreadWindows.CurrentInstance[ieModule.MainWindowHandle.ToInt32()] as MainThreadWindows;
                             if (win != null && win.CommandsInfo.Contains(commandId))
                             {
                                 ADXIECommandInfo info = (ADXIECommandInfo)win.CommandsInfo[commandId];
@@ -245,7 +245,7 @@ namespace ObroVik.IE
                     {
                         lock (MainThreadWindows.CurrentInstance)
                         {
-                            MainThreadWindows win = MainThreadWindows.CurrentInstance[((IntPtr)(ieModule.MainWindowHandle)).ToInt32()] as MainThreadWindows;
+                            MainThreadWindows win = MainThreadWindows.CurrentInstance[ieModule.MainWindowHandle.ToInt32()] as MainThreadWindows;
                             if (win != null && win.CommandsInfo.Contains(commandId))
                             {
                                 ADXIECommandInfo info = (ADXIECommandInfo)win.CommandsInfo[commandId];
@@ -335,7 +335,7 @@ namespace ObroVik.IE
                     {
                         lock (MainThreadWindows.CurrentInstance)
                         {
-                            MainThreadWindows win = MainThreadWindows.CurrentInstance[((IntPtr)(ieModule.MainWindowHandle)).ToInt32()] as MainThreadWindows;
+                            MainThreadWindows win = MainThreadWindows.CurrentInstance[ieModule.MainWindowHandle.ToInt32()] as MainThreadWindows;
                             if (win != null && win.CommandsInfo.Contains(commandId))
                             {
                                 ADXIECommandInfo info = (ADXIECommandInfo)win.CommandsInfo[commandId];
@@ -381,7 +381,7 @@ namespace ObroVik.IE
                     {
                         lock (MainThreadWindows.CurrentInstance)
                         {
-                            MainThreadWindows win = MainThreadWindows.CurrentInstance[((IntPtr)(ieModule.MainWindowHandle)).ToInt32()] as MainThreadWindows;
+                            MainThreadWindows win = MainThreadWindows.CurrentInstance[ieModule.MainWindowHandle.ToInt32()] as MainThreadWindows;
                             if (win != null && win.CommandsInfo.Contains(commandId))
                             {
                                 ADXIECommandInfo info = (ADXIECommandInfo)win.CommandsInfo[commandId];
@@ -509,7 +509,7 @@ namespace ObroVik.IE
                     {
                         for (int i = 0; i < bytes.Length; i++)
                         {
-                            defaultId += (uint)((uint)bytes[i] * (uint)i);
+                            defaultId += bytes[i] * (uint)i;
                         }
                     }
                 }

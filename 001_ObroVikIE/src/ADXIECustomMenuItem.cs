@@ -108,7 +108,7 @@ namespace ObroVik.IE
             // Win32 requires cbSize to hold the structure size. fMask is left zero, so overrides
             // must set which fields apply.
             result.cbSize = (uint)Marshal.SizeOf(typeof(Win32.MENUITEMINFO));
-            result.wID = (uint)id;
+            result.wID = id;
         
             return result;
         }

@@ -72,7 +72,7 @@ namespace ObroVik.IE
 				// events hold null in this field and are skipped. Delegate equality compares
 				// target and method, so a new delegate for the same method on the same object
 				// still matches.
-				if ((helper.m_CommandStateChangeDelegate != null && ((ObroVik.IE.ADXIECommandStateChangeEventHandler_Internal)(helper.m_CommandStateChangeDelegate)).Equals(value))) 
+				if ((helper.m_CommandStateChangeDelegate != null && helper.m_CommandStateChangeDelegate.Equals(value))) 
 				{
 					// The helper leaves the list before Unadvise is called, so if Unadvise throws,
 					// the helper is already gone from the list.
@@ -146,7 +146,7 @@ namespace ObroVik.IE
 			{
 				ADXIEWebBrowserEvents2_SinkHelper helper = (ADXIEWebBrowserEvents2_SinkHelper) m_aEventSinkHelpers[i];
 
-				if ((helper.m_DocumentCompleteDelegate != null && ((ObroVik.IE.ADXIEDocumentCompleteEventHandler_Internal)(helper.m_DocumentCompleteDelegate)).Equals(value))) 
+				if ((helper.m_DocumentCompleteDelegate != null && helper.m_DocumentCompleteDelegate.Equals(value))) 
 				{
 					m_aEventSinkHelpers.RemoveAt(i);
 					m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -203,7 +203,7 @@ namespace ObroVik.IE
 			{
 				ADXIEWebBrowserEvents2_SinkHelper helper = (ADXIEWebBrowserEvents2_SinkHelper) m_aEventSinkHelpers[i];
 
-				if ((helper.m_DownloadBeginDelegate != null && ((ObroVik.IE.ADXIEDownloadBeginEventHandler_Internal)(helper.m_DownloadBeginDelegate)).Equals(value))) 
+				if ((helper.m_DownloadBeginDelegate != null && helper.m_DownloadBeginDelegate.Equals(value))) 
 				{
 					m_aEventSinkHelpers.RemoveAt(i);
 					m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -260,7 +260,7 @@ namespace ObroVik.IE
 			{
 				ADXIEWebBrowserEvents2_SinkHelper helper = (ADXIEWebBrowserEvents2_SinkHelper) m_aEventSinkHelpers[i];
 
-				if ((helper.m_DownloadCompleteDelegate != null && ((ObroVik.IE.ADXIEDownloadCompleteEventHandler_Internal)(helper.m_DownloadCompleteDelegate)).Equals(value))) 
+				if ((helper.m_DownloadCompleteDelegate != null && helper.m_DownloadCompleteDelegate.Equals(value))) 
 				{
 					m_aEventSinkHelpers.RemoveAt(i);
 					m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -317,7 +317,7 @@ namespace ObroVik.IE
 			{
 				ADXIEWebBrowserEvents2_SinkHelper helper = (ADXIEWebBrowserEvents2_SinkHelper) m_aEventSinkHelpers[i];
 
-				if ((helper.m_FileDownloadDelegate != null && ((ObroVik.IE.ADXIEFileDownloadEventHandler_Internal)(helper.m_FileDownloadDelegate)).Equals(value))) 
+				if ((helper.m_FileDownloadDelegate != null && helper.m_FileDownloadDelegate.Equals(value))) 
 				{
 					m_aEventSinkHelpers.RemoveAt(i);
 					m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -374,7 +374,7 @@ namespace ObroVik.IE
 			{
 				ADXIEWebBrowserEvents2_SinkHelper helper = (ADXIEWebBrowserEvents2_SinkHelper) m_aEventSinkHelpers[i];
 
-				if ((helper.m_NavigateComplete2Delegate != null && ((ObroVik.IE.ADXIENavigateComplete2EventHandler_Internal)(helper.m_NavigateComplete2Delegate)).Equals(value))) 
+				if ((helper.m_NavigateComplete2Delegate != null && helper.m_NavigateComplete2Delegate.Equals(value))) 
 				{
 					m_aEventSinkHelpers.RemoveAt(i);
 					m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -431,7 +431,7 @@ namespace ObroVik.IE
 			{
 				ADXIEWebBrowserEvents2_SinkHelper helper = (ADXIEWebBrowserEvents2_SinkHelper) m_aEventSinkHelpers[i];
 
-				if ((helper.m_NavigateErrorDelegate != null && ((ObroVik.IE.ADXIENavigateErrorEventHandler_Internal)(helper.m_NavigateErrorDelegate)).Equals(value))) 
+				if ((helper.m_NavigateErrorDelegate != null && helper.m_NavigateErrorDelegate.Equals(value))) 
 				{
 					m_aEventSinkHelpers.RemoveAt(i);
 					m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -488,7 +488,7 @@ namespace ObroVik.IE
 			{
 				ADXIEWebBrowserEvents2_SinkHelper helper = (ADXIEWebBrowserEvents2_SinkHelper) m_aEventSinkHelpers[i];
 
-				if ((helper.m_NewWindow2Delegate != null && ((ObroVik.IE.ADXIENewWindow2EventHandler_Internal)(helper.m_NewWindow2Delegate)).Equals(value))) 
+				if ((helper.m_NewWindow2Delegate != null && helper.m_NewWindow2Delegate.Equals(value))) 
 				{
 					m_aEventSinkHelpers.RemoveAt(i);
 					m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -545,7 +545,7 @@ namespace ObroVik.IE
 			{
 				ADXIEWebBrowserEvents2_SinkHelper helper = (ADXIEWebBrowserEvents2_SinkHelper) m_aEventSinkHelpers[i];
 
-				if ((helper.m_NewWindow3Delegate != null && ((ObroVik.IE.ADXIENewWindow3EventHandler_Internal)(helper.m_NewWindow3Delegate)).Equals(value))) 
+				if ((helper.m_NewWindow3Delegate != null && helper.m_NewWindow3Delegate.Equals(value))) 
 				{
 					m_aEventSinkHelpers.RemoveAt(i);
 					m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -602,7 +602,7 @@ namespace ObroVik.IE
 			{
 				ADXIEWebBrowserEvents2_SinkHelper helper = (ADXIEWebBrowserEvents2_SinkHelper) m_aEventSinkHelpers[i];
 
-				if ((helper.m_OnFullScreenDelegate != null && ((ObroVik.IE.ADXIEOnFullScreenEventHandler_Internal)(helper.m_OnFullScreenDelegate)).Equals(value))) 
+				if ((helper.m_OnFullScreenDelegate != null && helper.m_OnFullScreenDelegate.Equals(value))) 
 				{
 					m_aEventSinkHelpers.RemoveAt(i);
 					m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -659,7 +659,7 @@ namespace ObroVik.IE
 			{
 				ADXIEWebBrowserEvents2_SinkHelper helper = (ADXIEWebBrowserEvents2_SinkHelper) m_aEventSinkHelpers[i];
 
-				if ((helper.m_OnMenuBarDelegate != null && ((ObroVik.IE.ADXIEOnMenuBarEventHandler_Internal)(helper.m_OnMenuBarDelegate)).Equals(value))) 
+				if ((helper.m_OnMenuBarDelegate != null && helper.m_OnMenuBarDelegate.Equals(value))) 
 				{
 					m_aEventSinkHelpers.RemoveAt(i);
 					m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -716,7 +716,7 @@ namespace ObroVik.IE
 			{
 				ADXIEWebBrowserEvents2_SinkHelper helper = (ADXIEWebBrowserEvents2_SinkHelper) m_aEventSinkHelpers[i];
 
-				if ((helper.m_OnQuitDelegate != null && ((ObroVik.IE.ADXIEOnQuitEventHandler_Internal)(helper.m_OnQuitDelegate)).Equals(value))) 
+				if ((helper.m_OnQuitDelegate != null && helper.m_OnQuitDelegate.Equals(value))) 
 				{
 					m_aEventSinkHelpers.RemoveAt(i);
 					m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -773,7 +773,7 @@ namespace ObroVik.IE
 			{
 				ADXIEWebBrowserEvents2_SinkHelper helper = (ADXIEWebBrowserEvents2_SinkHelper) m_aEventSinkHelpers[i];
 
-				if ((helper.m_OnStatusBarDelegate != null && ((ObroVik.IE.ADXIEOnStatusBarEventHandler_Internal)(helper.m_OnStatusBarDelegate)).Equals(value))) 
+				if ((helper.m_OnStatusBarDelegate != null && helper.m_OnStatusBarDelegate.Equals(value))) 
 				{
 					m_aEventSinkHelpers.RemoveAt(i);
 					m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -830,7 +830,7 @@ namespace ObroVik.IE
 			{
 				ADXIEWebBrowserEvents2_SinkHelper helper = (ADXIEWebBrowserEvents2_SinkHelper) m_aEventSinkHelpers[i];
 
-				if ((helper.m_OnTheaterModeDelegate != null && ((ObroVik.IE.ADXIEOnTheaterModeEventHandler_Internal)(helper.m_OnTheaterModeDelegate)).Equals(value))) 
+				if ((helper.m_OnTheaterModeDelegate != null && helper.m_OnTheaterModeDelegate.Equals(value))) 
 				{
 					m_aEventSinkHelpers.RemoveAt(i);
 					m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -887,7 +887,7 @@ namespace ObroVik.IE
 			{
 				ADXIEWebBrowserEvents2_SinkHelper helper = (ADXIEWebBrowserEvents2_SinkHelper) m_aEventSinkHelpers[i];
 
-				if ((helper.m_OnToolBarDelegate != null && ((ObroVik.IE.ADXIEOnToolBarEventHandler_Internal)(helper.m_OnToolBarDelegate)).Equals(value))) 
+				if ((helper.m_OnToolBarDelegate != null && helper.m_OnToolBarDelegate.Equals(value))) 
 				{
 					m_aEventSinkHelpers.RemoveAt(i);
 					m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -944,7 +944,7 @@ namespace ObroVik.IE
 			{
 				ADXIEWebBrowserEvents2_SinkHelper helper = (ADXIEWebBrowserEvents2_SinkHelper) m_aEventSinkHelpers[i];
 
-				if ((helper.m_OnVisibleDelegate != null && ((ObroVik.IE.ADXIEOnVisibleEventHandler_Internal)(helper.m_OnVisibleDelegate)).Equals(value))) 
+				if ((helper.m_OnVisibleDelegate != null && helper.m_OnVisibleDelegate.Equals(value))) 
 				{
 					m_aEventSinkHelpers.RemoveAt(i);
 					m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -1001,7 +1001,7 @@ namespace ObroVik.IE
 			{
 				ADXIEWebBrowserEvents2_SinkHelper helper = (ADXIEWebBrowserEvents2_SinkHelper) m_aEventSinkHelpers[i];
 
-				if ((helper.m_PrintTemplateInstantiationDelegate != null && ((ObroVik.IE.ADXIEPrintTemplateInstantiationEventHandler_Internal)(helper.m_PrintTemplateInstantiationDelegate)).Equals(value))) 
+				if ((helper.m_PrintTemplateInstantiationDelegate != null && helper.m_PrintTemplateInstantiationDelegate.Equals(value))) 
 				{
 					m_aEventSinkHelpers.RemoveAt(i);
 					m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -1058,7 +1058,7 @@ namespace ObroVik.IE
 			{
 				ADXIEWebBrowserEvents2_SinkHelper helper = (ADXIEWebBrowserEvents2_SinkHelper) m_aEventSinkHelpers[i];
 
-				if ((helper.m_PrintTemplateTeardownDelegate != null && ((ObroVik.IE.ADXIEPrintTemplateTeardownEventHandler_Internal)(helper.m_PrintTemplateTeardownDelegate)).Equals(value))) 
+				if ((helper.m_PrintTemplateTeardownDelegate != null && helper.m_PrintTemplateTeardownDelegate.Equals(value))) 
 				{
 					m_aEventSinkHelpers.RemoveAt(i);
 					m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -1115,7 +1115,7 @@ namespace ObroVik.IE
 			{
 				ADXIEWebBrowserEvents2_SinkHelper helper = (ADXIEWebBrowserEvents2_SinkHelper) m_aEventSinkHelpers[i];
 
-				if ((helper.m_PrivacyImpactedStateChangeDelegate != null && ((ObroVik.IE.ADXIEPrivacyImpactedStateChangeEventHandler_Internal)(helper.m_PrivacyImpactedStateChangeDelegate)).Equals(value))) 
+				if ((helper.m_PrivacyImpactedStateChangeDelegate != null && helper.m_PrivacyImpactedStateChangeDelegate.Equals(value))) 
 				{
 					m_aEventSinkHelpers.RemoveAt(i);
 					m_ConnectionPoint.Unadvise(helper.m_dwCookie);

@@ -711,7 +711,7 @@ namespace ObroVik.IE
 				lock(this) 
 				{
 					if (nativeWindow != null)
-						return (IntPtr)nativeWindow.Handle;
+						return nativeWindow.Handle;
 				}
 				return IntPtr.Zero;
 			}

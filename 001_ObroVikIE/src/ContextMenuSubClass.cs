@@ -534,12 +534,12 @@ namespace ObroVik.IE
       {
         Win32.NONCLIENTMETRICS_Vista ncm = new Win32.NONCLIENTMETRICS_Vista();
         ncm.cbSize = (uint)Marshal.SizeOf(ncm);
-        Win32.SystemParametersInfo((uint)Win32.SPI_GETNONCLIENTMETRICS, ncm.cbSize, ref ncm, 0);
+        Win32.SystemParametersInfo(Win32.SPI_GETNONCLIENTMETRICS, ncm.cbSize, ref ncm, 0);
         return Win32.CreateFontIndirect(ref ncm.lfMenuFont);
       }
       Win32.NONCLIENTMETRICS_XP ncmXP = new Win32.NONCLIENTMETRICS_XP();
       ncmXP.cbSize = (uint)Marshal.SizeOf(ncmXP);
-      Win32.SystemParametersInfo((uint)Win32.SPI_GETNONCLIENTMETRICS, ncmXP.cbSize, ref ncmXP, 0);
+      Win32.SystemParametersInfo(Win32.SPI_GETNONCLIENTMETRICS, ncmXP.cbSize, ref ncmXP, 0);
       return Win32.CreateFontIndirect(ref ncmXP.lfMenuFont);
     }
 

@@ -764,7 +764,7 @@ internal class MainThreadWindows : IDisposable
             // The combined TBBUTTON array goes into a CoTaskMem block sized wParam *
             // sizeof(TBBUTTON), after wParam has already grown by the custom count. For example, 3
             // custom buttons + 20 browser buttons gives 23 entries.
-            lParam = (int)(IntPtr)Marshal.AllocCoTaskMem(wParam * Marshal.SizeOf(typeof(Win32.TBBUTTON)));
+            lParam = (int)Marshal.AllocCoTaskMem(wParam * Marshal.SizeOf(typeof(Win32.TBBUTTON)));
             MarshalEx.StructureArrayToPtr((IntPtr)lParam, newButtons);
           }
         }
@@ -1282,7 +1282,7 @@ internal class MainThreadWindows : IDisposable
       lock (CurrentInstance)
       {
         enableTracking = false;
-        idCommand = (int)(wParam & 0xFFFF);
+        idCommand = wParam & 0xFFFF;
         // Clicks on custom commands refresh the cached state. They go to the active tab as a
         // posted event and return 0, so the browser never handles them. All other commands pass
         // through.
@@ -1390,7 +1390,7 @@ internal class MainThreadWindows : IDisposable
           }
 				}
 				else
-          if(nmHdr.code == (int)Win32.TBN_DROPDOWN)
+          if(nmHdr.code == Win32.TBN_DROPDOWN)
           {
             lock(CurrentInstance)
             {
@@ -1503,7 +1503,7 @@ internal class MainThreadWindows : IDisposable
             }
           }
           else
-            if (nmHdr.code == (int)Win32.TBN_INITCUSTOMIZE)
+            if (nmHdr.code == Win32.TBN_INITCUSTOMIZE)
             {
               lock (CurrentInstance)
               {
@@ -1519,13 +1519,13 @@ internal class MainThreadWindows : IDisposable
                   for (int i = 0; i < count; i++)
                   {
                     Win32.SendMessage(nmHdr.hwndFrom, Win32.TB_GETBUTTON, (uint)i, ref btn);
-                    this.originalPosition[i] = (int)btn.idCommand;
+                    this.originalPosition[i] = btn.idCommand;
                   }
                 }
               }
             }
             else
-                if (nmHdr.code == (int)Win32.TBN_ENDADJUST)
+                if (nmHdr.code == Win32.TBN_ENDADJUST)
                 {
                   lock (CurrentInstance)
                   {
@@ -1534,7 +1534,7 @@ internal class MainThreadWindows : IDisposable
                   }
                 }
                 else
-                      if (nmHdr.code == (int)Win32.TBN_QUERYINSERT)
+                      if (nmHdr.code == Win32.TBN_QUERYINSERT)
                       {
                         lock (CurrentInstance)
                         {
@@ -1549,7 +1549,7 @@ internal class MainThreadWindows : IDisposable
                         }
                       }
                       else
-                        if (nmHdr.code == (int)Win32.TBN_QUERYDELETE)
+                        if (nmHdr.code == Win32.TBN_QUERYDELETE)
                         {
                           lock (CurrentInstance)
                           {
@@ -1562,13 +1562,13 @@ internal class MainThreadWindows : IDisposable
                           }
                         }
                         else
-                          if (nmHdr.code == (int)Win32.TTN_GETDISPINFO)
+                          if (nmHdr.code == Win32.TTN_GETDISPINFO)
                           {
                             lock (CurrentInstance)
                             {
-                              if (this.CommandsInfo.ContainsKey((int)nmHdr.idFrom) && !this.menuActive)
+                              if (this.CommandsInfo.ContainsKey(nmHdr.idFrom) && !this.menuActive)
                               {
-                                ADXIECommandInfo commandInfo = (ADXIECommandInfo)this.CommandsInfo[(int)nmHdr.idFrom];
+                                ADXIECommandInfo commandInfo = (ADXIECommandInfo)this.CommandsInfo[nmHdr.idFrom];
                                 if (!string.IsNullOrEmpty(commandInfo.tooltip))
                                 {
                                   // The tooltip text pointer is written into the lpszText field
@@ -1586,7 +1586,7 @@ internal class MainThreadWindows : IDisposable
                             }
                           }
                           else
-                                  if (nmHdr.code == (int)Win32.TBN_GETBUTTONINFO)
+                                  if (nmHdr.code == Win32.TBN_GETBUTTONINFO)
                                   {
                                     lock (CurrentInstance)
                                     {
@@ -2363,9 +2363,9 @@ internal class MainThreadWindows : IDisposable
     // Part 0 is used in normal mode. In simple mode the text goes to part 0xff. The HGlobal string
     // passed with SB_SETTEXT is not freed here.
     if (Win32.SendMessage(hwndStatusBar, Win32.SB_ISSIMPLE, 0, 0) == 0)
-      Win32.SendMessage(hwndStatusBar, (int)Win32.SB_SETTEXT, 0, Marshal.StringToHGlobalUni(text).ToInt32());
+      Win32.SendMessage(hwndStatusBar, Win32.SB_SETTEXT, 0, Marshal.StringToHGlobalUni(text).ToInt32());
     else
-      Win32.SendMessage(hwndStatusBar, (int)Win32.SB_SETTEXT, 0xff, Marshal.StringToHGlobalUni(text).ToInt32());
+      Win32.SendMessage(hwndStatusBar, Win32.SB_SETTEXT, 0xff, Marshal.StringToHGlobalUni(text).ToInt32());
   }
 
   private string GetStatusText()

@@ -468,7 +468,7 @@ namespace ObroVik.IE
                     pt.x = unchecked((short)(lpMsg.lParam & 0xFFFF));
                     // The low and high 16-bit words are read as signed values, so a coordinate on a
                     // monitor left of or above the primary one stays negative here.
-                    pt.y = (int)(lpMsg.lParam >> 16);
+                    pt.y = lpMsg.lParam >> 16;
                     Win32.ScreenToClient(hwndCommands, ref pt);
                     int idx = Win32.SendMessage(hwndCommands, (uint)Win32.Msgs.TB_HITTEST, 0, ref pt);
                     if (idx >= 0)
