@@ -422,7 +422,7 @@ namespace ObroVik.IE
 	                // remove. The fields are still reset.
 	                if (itemId > 0)
 	                {
-	                    Win32.RemoveMenu((IntPtr) lpHMenu, (uint) itemId, 0);
+	                    Win32.RemoveMenu((IntPtr) lpHMenu, (uint) itemId, Win32.MF_BYCOMMAND);
 	                    if (this.ctxLocal != IntPtr.Zero) 
                             Win32.DestroyMenu(ctxLocal);
 	                    submenuHandlesList.Clear();

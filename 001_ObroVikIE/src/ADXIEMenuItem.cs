@@ -333,7 +333,7 @@ namespace ObroVik.IE
             mii.fType = mii.fType;
             // Replaces any mask set by the base class; MIIM_DATA is added below only when the data
             // block is allocated.
-            mii.fMask = 0x143; // MIIM_STATE | MIIM_ID | MIIM_STRING | MIIM_FTYPE
+            mii.fMask = Win32.MIIM_STATE | Win32.MIIM_ID | Win32.MIIM_STRING | Win32.MIIM_FTYPE;
             if (this.RadioCheck)
                 mii.fType |= Win32.MFT_RADIOCHECK;
             if (this.Checked)

@@ -73,8 +73,8 @@ namespace ObroVik.IE
             this.itemId = (short)id;
             Win32.MENUITEMINFO result = base.GetMenuItemInfo(id);
             // Only type and id are set, so no caption is sent for a separator.
-            result.fMask = 0x100 | 0x2; // MIIM_FTYPE | MIIM_ID
-            result.fType = 0x800; // MFT_SEPARATOR
+            result.fMask = Win32.MIIM_FTYPE | Win32.MIIM_ID;
+            result.fType = Win32.MFT_SEPARATOR;
             
             return result;
         }

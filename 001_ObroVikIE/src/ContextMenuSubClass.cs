@@ -347,8 +347,8 @@ namespace ObroVik.IE
         this.hTheme = this.OpenThemeData(this.module.MainWindowHandle, ContextMenuSubClass.VSCLASS_MENU);
         if (this.hTheme != IntPtr.Zero)
         {
-          this.GetThemePartSize(this.hTheme, IntPtr.Zero, 11 /*MP_POPUPCHECK*/, 0, IntPtr.Zero, 1 /*TS_TRUE*/, ref this.sizePopupCheck);
-          this.GetThemePartSize(this.hTheme, IntPtr.Zero, 15 /*MP_POPUPSEPARATOR*/, 0, IntPtr.Zero, 1 /*TS_TRUE*/, ref this.sizePopupSeparator);
+          this.GetThemePartSize(this.hTheme, IntPtr.Zero, 11 /*MP_POPUPCHECK*/, 0, IntPtr.Zero, TS_TRUE, ref this.sizePopupCheck);
+          this.GetThemePartSize(this.hTheme, IntPtr.Zero, 15 /*MP_POPUPSEPARATOR*/, 0, IntPtr.Zero, TS_TRUE, ref this.sizePopupSeparator);
           this.GetThemeInt(this.hTheme, COLOR_HIGHLIGHTTEXT, 0, 2403 /*TMT_BORDERSIZE*/, ref this.iPopupBorderSize);
           this.GetThemeInt(this.hTheme, 9 /*MP_POPUPBACKGROUND*/, 0, 2403 /*TMT_BORDERSIZE*/, ref this.iPopupBgBorderSize);
           this.GetThemeMargins(this.hTheme, IntPtr.Zero, 11 /*MP_POPUPCHECK*/, 0, 3602 /*TMT_CONTENTMARGINS*/, IntPtr.Zero, ref this.marPopupCheck);
@@ -1426,7 +1426,7 @@ namespace ObroVik.IE
         if (this.module.IEVersion <= 7)
           this.UnloadMenuPopup(wParam);
       }
-      else if (msg == 287) // WM_MENUSELECT
+      else if (msg == Win32.WM_MENUSELECT)
       {
         int rc = Win32.CallWindowProc(this.oldIEServerWndProc, hwnd, (int)msg, wParam, lParam);
         // itemId is reset on every selection change, so a stale id never outlives the item it came
@@ -1442,7 +1442,7 @@ namespace ObroVik.IE
           mii.cbSize = (uint)Marshal.SizeOf(typeof(Win32.MENUITEMINFO));
           // For a normal item the low word is already the command id. For a popup item it is a
           // position, so the real id is read with GetMenuItemInfo by position.
-          if ((uiATPMode & 0x0010 /*MF_POPUP*/) != 0x0010)
+          if ((uiATPMode & Win32.MF_POPUP) != Win32.MF_POPUP)
           {
             this.itemId = wIDCmd;
             if (this.msgHook != null)
@@ -1453,7 +1453,7 @@ namespace ObroVik.IE
           }
           else
           {
-            mii.fMask = 0x0102; // MIIM_FTYPE | MIIM_ID
+            mii.fMask = Win32.MIIM_FTYPE | Win32.MIIM_ID;
             if (Win32.GetMenuItemInfo(new IntPtr(lParam), (uint)wIDCmd, true, ref mii))
             {
               wIDCmd = (int)mii.wID;
@@ -1461,7 +1461,7 @@ namespace ObroVik.IE
           }
           // Separators and ids outside this instance's range are skipped, so the status text
           // changes only for custom commands.
-          if (wIDCmd >= this.startId && wIDCmd <= this.endId && (uiATPMode & 0x0800 /*MF_SEPARATOR*/) == 0)
+          if (wIDCmd >= this.startId && wIDCmd <= this.endId && (uiATPMode & Win32.MFT_SEPARATOR) == 0)
           {
             mii.fMask = Win32.MIIM_DATA;
 
@@ -1498,7 +1498,7 @@ namespace ObroVik.IE
         if (this.module.IEVersion <= 7)
           this.ExitMenuLoop();
       }
-      else if (msg == 0x0082) // WM_NCDESTROY
+      else if (msg == Win32.WM_NCDESTROY)
       {
         // The original procedure is restored before the window is destroyed, so later messages do
         // not reach a delegate that is about to be freed.
@@ -1642,7 +1642,7 @@ namespace ObroVik.IE
       int position = 0;
       Win32.MENUITEMINFO mii = new Win32.MENUITEMINFO();
       mii.cbSize = (uint)Marshal.SizeOf(typeof(Win32.MENUITEMINFO));
-      mii.fMask = 0x0102; // MIIM_FTYPE | MIIM_ID
+      mii.fMask = Win32.MIIM_FTYPE | Win32.MIIM_ID;
       int itemsCount = Win32.GetMenuItemCount(hmenu);
       if (itemsCount > 0)
       {

@@ -101,7 +101,7 @@ namespace ObroVik.IE
 				// The GCHandle keeps the delegate alive while native code holds the hook pointer;
 				// freeing it before unhooking would leave the hook calling a collected delegate.
 				msgProcHandle = GCHandle.Alloc(msgProc);			
-				currentMsgHook = Win32.SetWindowsHookEx(-1, msgProc, IntPtr.Zero, Win32.GetCurrentThreadId()); // WH_MSGFILTER
+				currentMsgHook = Win32.SetWindowsHookEx(Win32.WH_MSGFILTER, msgProc, IntPtr.Zero, Win32.GetCurrentThreadId());
 			}
 		}
 
@@ -129,10 +129,10 @@ namespace ObroVik.IE
 				{
 					Win32.SendMessage(this.hwndMainMenu, Win32.TB_GETBUTTON, (uint)i, ref tb);
 
-					// Exclude separators (style 1), disabled items (state 4 clear) and items with state 8.
-					if (((tb.fsStyle & 1) != 1) &&
-						((tb.fsState & 4) == 4) &&
-						((tb.fsState & 8) != 8))
+					// Exclude separators, disabled items and hidden items.
+					if (((tb.fsStyle & (int)Win32.TBStyles.BTNS_SEP) != (int)Win32.TBStyles.BTNS_SEP) &&
+						((tb.fsState & (int)Win32.TBStyles.TBSTATE_ENABLED) == (int)Win32.TBStyles.TBSTATE_ENABLED) &&
+						((tb.fsState & (int)Win32.TBStyles.TBSTATE_HIDDEN) != (int)Win32.TBStyles.TBSTATE_HIDDEN))
 						return i;
 				}
 			}
@@ -142,10 +142,10 @@ namespace ObroVik.IE
 				{
 					Win32.SendMessage(this.hwndMainMenu, Win32.TB_GETBUTTON, (uint)i, ref tb);
 
-					// Exclude separators (style 1), disabled items (state 4 clear) and items with state 8.
-					if (((tb.fsStyle & 1) != 1) && 
-						((tb.fsState & 4) == 4) && 
-						((tb.fsState & 8) != 8))
+					// Exclude separators, disabled items and hidden items.
+					if (((tb.fsStyle & (int)Win32.TBStyles.BTNS_SEP) != (int)Win32.TBStyles.BTNS_SEP) && 
+						((tb.fsState & (int)Win32.TBStyles.TBSTATE_ENABLED) == (int)Win32.TBStyles.TBSTATE_ENABLED) && 
+						((tb.fsState & (int)Win32.TBStyles.TBSTATE_HIDDEN) != (int)Win32.TBStyles.TBSTATE_HIDDEN))
 						return i;
 				}
 			}
@@ -219,7 +219,7 @@ namespace ObroVik.IE
 			
 			switch (nCode) 
 			{
-				case 2: // MSGF_MENU
+				case Win32.MSGF_MENU:
 				{
 					Win32.Msg wMsg = new Win32.Msg();
 					wMsg.pt = new POINT();
@@ -230,11 +230,11 @@ namespace ObroVik.IE
 							
 							this.firstStart = true;
 							// Posting a down-arrow press opens the drop-down of the selected item.
-							Win32.PostMessage(hwndMainMenu, Win32.WM_KEYDOWN, 40, 0); //operate with selection
-							Win32.PostMessage(hwndMainMenu, Win32.WM_KEYUP, 40, 0);
+							Win32.PostMessage(hwndMainMenu, Win32.WM_KEYDOWN, (int)Win32.VIRTUALKEYS.VK_DOWN, 0); //operate with selection
+							Win32.PostMessage(hwndMainMenu, Win32.WM_KEYUP, (int)Win32.VIRTUALKEYS.VK_DOWN, 0);
 							return 1;
 
-						case 287: // WM_MENUSELECT
+						case Win32.WM_MENUSELECT:
 							isSubMenu = false;
 							firstStart = false;
 							checkSubMenuLeft = false;
@@ -259,10 +259,10 @@ namespace ObroVik.IE
 								if (tmpIndex >= 0) 
 								{
 									this.hotTrackEnabled = true;
-									Win32.PostMessage(hwndMainMenu, 31, 0, 0); // WM_CANCELMODE
+									Win32.PostMessage(hwndMainMenu, (uint)Win32.Msgs.WM_CANCELMODE, 0, 0);
 									// The menu is cancelled first, then the index and direction
 									// are posted so the toolbar can reopen the neighbouring item.
-									Win32.PostMessage(hwndMainMenu, 11818, activeCommand, Win32.VK_LEFT); // end start menu
+									Win32.PostMessage(hwndMainMenu, Win32.WM_ADWAT_CBNBUTTONREPLACEKEYDOWN, activeCommand, Win32.VK_LEFT);
 									return 1;
 								}
 							}
@@ -272,8 +272,8 @@ namespace ObroVik.IE
 								if (tmpIndex >= 0) 
 								{
 									this.hotTrackEnabled = true;
-									Win32.PostMessage(hwndMainMenu, 31, 0, 0); // WM_CANCELMODE
-									Win32.PostMessage(hwndMainMenu, 11818, activeCommand, Win32.VK_RIGHT); // end start menu
+									Win32.PostMessage(hwndMainMenu, (uint)Win32.Msgs.WM_CANCELMODE, 0, 0);
+									Win32.PostMessage(hwndMainMenu, Win32.WM_ADWAT_CBNBUTTONREPLACEKEYDOWN, activeCommand, Win32.VK_RIGHT);
 									return 1;
 								}
 							}
@@ -288,8 +288,8 @@ namespace ObroVik.IE
 									if (tmpIndex >= 0) 
 									{
 										this.hotTrackEnabled = true;
-										Win32.PostMessage(hwndMainMenu, 31, 0, 0); // WM_CANCELMODE
-										Win32.PostMessage(hwndMainMenu, 11818, activeCommand, Win32.VK_LEFT); // end start menu
+										Win32.PostMessage(hwndMainMenu, (uint)Win32.Msgs.WM_CANCELMODE, 0, 0);
+										Win32.PostMessage(hwndMainMenu, Win32.WM_ADWAT_CBNBUTTONREPLACEKEYDOWN, activeCommand, Win32.VK_LEFT);
 										return 1;
 									}
 								}
@@ -311,8 +311,8 @@ namespace ObroVik.IE
 									if (tmpIndex >= 0) 
 									{
 										this.hotTrackEnabled = true;
-										Win32.PostMessage(hwndMainMenu, 31, 0, 0); // WM_CANCELMODE
-										Win32.PostMessage(hwndMainMenu, 11818, activeCommand, Win32.VK_RIGHT); // end start menu
+										Win32.PostMessage(hwndMainMenu, (uint)Win32.Msgs.WM_CANCELMODE, 0, 0);
+										Win32.PostMessage(hwndMainMenu, Win32.WM_ADWAT_CBNBUTTONREPLACEKEYDOWN, activeCommand, Win32.VK_RIGHT);
 										return 1;
 									}
 								}
@@ -325,17 +325,17 @@ namespace ObroVik.IE
 							}
 							break;
 
-						case 514: // WM_LBUTTONUP
+						case Win32.WM_LBUTTONUP:
 							if (firstStart) 
 							{
 								this.firstStart = false;
-								Win32.PostMessage(hwndMainMenu, Win32.WM_KEYDOWN, 40, 0); //operate with selection
-								Win32.PostMessage(hwndMainMenu, Win32.WM_KEYUP, 40, 0);
+								Win32.PostMessage(hwndMainMenu, Win32.WM_KEYDOWN, (int)Win32.VIRTUALKEYS.VK_DOWN, 0); //operate with selection
+								Win32.PostMessage(hwndMainMenu, Win32.WM_KEYUP, (int)Win32.VIRTUALKEYS.VK_DOWN, 0);
 							}
 							break;
 
 						case Win32.WM_MOUSEMOVE:
-						case 513: // WM_LBUTTONDOWN
+						case Win32.WM_LBUTTONDOWN:
 						{
 							POINT pos = new POINT();
 							// Screen coordinates are packed in lParam, low 16 bits x and high bits
@@ -359,25 +359,25 @@ namespace ObroVik.IE
 											Win32.TBBUTTON tb = new Win32.TBBUTTON();
 											Win32.SendMessage(this.hwndMainMenu, Win32.TB_GETBUTTON, (uint)curIndex, ref tb);
 											//skip separators and disabled buttons
-											if (((tb.fsStyle & 1) != 1) &&
-												((tb.fsState & 4) == 4))
+											if (((tb.fsStyle & (int)Win32.TBStyles.BTNS_SEP) != (int)Win32.TBStyles.BTNS_SEP) &&
+												((tb.fsState & (int)Win32.TBStyles.TBSTATE_ENABLED) == (int)Win32.TBStyles.TBSTATE_ENABLED))
 											{
 												hotTrackEnabled = true;
-												Win32.PostMessage(this.hwndMainMenu, 31, 0, 0); // WM_CANCELMODE
-												Win32.PostMessage(this.hwndMainMenu, 11818, curIndex, 0); // end start menu
+												Win32.PostMessage(this.hwndMainMenu, (uint)Win32.Msgs.WM_CANCELMODE, 0, 0);
+												Win32.PostMessage(this.hwndMainMenu, Win32.WM_ADWAT_CBNBUTTONREPLACEKEYDOWN, curIndex, 0);
 												return 1;
 											}
 										}
 									}
 									oldLocation = pos;
 								}
-								else if (wMsg.message == 513) 
+								else if (wMsg.message == Win32.WM_LBUTTONDOWN) 
 								{
 									// Clicking the item whose menu is already open closes it
 									// instead of reopening.
 									if (activeCommand == curIndex) 
 									{
-										Win32.PostMessage(hwndMainMenu, 31, 0, 0); // WM_CANCELMODE
+										Win32.PostMessage(hwndMainMenu, (uint)Win32.Msgs.WM_CANCELMODE, 0, 0);
 										return 1;
 									}
 								}

@@ -171,7 +171,7 @@ namespace ObroVik.IE
 				int next = ((index + step * i) % count + count) % count;
 				Win32.TBBUTTON tb = new Win32.TBBUTTON();
 				Win32.SendMessage(this.hwndMainMenu, Win32.TB_GETBUTTON, (uint)next, ref tb);
-				if (((tb.fsStyle & 1) != 1) && ((tb.fsState & 4) == 4) && ((tb.fsState & 8) != 8))
+				if (((tb.fsStyle & (int)Win32.TBStyles.BTNS_SEP) != (int)Win32.TBStyles.BTNS_SEP) && ((tb.fsState & (int)Win32.TBStyles.TBSTATE_ENABLED) == (int)Win32.TBStyles.TBSTATE_ENABLED) && ((tb.fsState & (int)Win32.TBStyles.TBSTATE_HIDDEN) != (int)Win32.TBStyles.TBSTATE_HIDDEN))
 					return next;
 			}
 			return -1;

@@ -778,12 +778,11 @@ namespace ObroVik.IE
 			this.hToolbar = (IntPtr)parent;
 			this.tbDisp = pDisp;
 
-			// The value 0x40000000 adds WS_CHILD to the style (index -16), and this must happen
-			// before SetParent so the control becomes a true child of the given window. ShowWindow
-			// with 4 then shows it without activating it.
-			Win32.SetWindowLong(this.Handle, -16, Win32.GetWindowLong(this.Handle, -16) | 0x40000000u);
+			// WS_CHILD is added to the style before SetParent, so the control becomes a true child
+			// of the given window. SW_SHOWNOACTIVATE then shows it without activating it.
+			Win32.SetWindowLong(this.Handle, Win32.GWL_STYLE, Win32.GetWindowLong(this.Handle, Win32.GWL_STYLE) | Win32.WS_CHILD);
 			Win32.SetParent(this.Handle, (IntPtr)parent);
-			Win32.ShowWindow(this.Handle, 4);
+			Win32.ShowWindow(this.Handle, Win32.SW_SHOWNOACTIVATE);
 		}
 
 		private IInputObjectSite BandObjectSite;
@@ -889,14 +888,14 @@ namespace ObroVik.IE
 									if (sendAsyncProc != null)
 										sendAsyncProcHandle = GCHandle.Alloc(sendAsyncProc);
 
-									// A WH_GETMESSAGE hook (type 2) only sees one thread's queue.
+									// A WH_KEYBOARD hook only sees one thread's input.
 									// When the frame window is pumped by a thread other than the
 									// one that created this toolbar, a second hook is installed
 									// there so shortcuts are caught on both threads.
 									int threadForWnd = Win32.GetWindowThreadProcessId(hwndParent, IntPtr.Zero);
 									if (threadForWnd != currentThread)
-										hostWndHook = Win32.SetWindowsHookEx(2, keyboardProc2, IntPtr.Zero, threadForWnd);
-									currentWndHook = Win32.SetWindowsHookEx(2, keyboardProc1, IntPtr.Zero, currentThread);
+										hostWndHook = Win32.SetWindowsHookEx(Win32.WH_KEYBOARD, keyboardProc2, IntPtr.Zero, threadForWnd);
+									currentWndHook = Win32.SetWindowsHookEx(Win32.WH_KEYBOARD, keyboardProc1, IntPtr.Zero, currentThread);
 								}
 								// Message 11781 is posted rather than raised directly, so whatever
 								// its handler does runs after SetSite has returned to the browser.
@@ -1003,11 +1002,11 @@ namespace ObroVik.IE
 		{
 			switch (msg.wParam)
 			{
-				// Tab (9) moves between child controls with wrap-around. When no control can take
+				// Tab moves between child controls with wrap-around. When no control can take
 				// focus, focus moves to hToolbar and S_FALSE is returned so the browser can move
-				// focus on. Key code 117 is returned unhandled, and every other message is
-				// translated and dispatched here.
-				case 9:
+				// focus on. F6 is returned unhandled, and every other message is translated and
+				// dispatched here.
+				case (int)Keys.Tab:
 				{
 					GetNextControl(this.ActiveControl, ModifierKeys != Keys.Shift);
 					bool success = SelectNextControl(ActiveControl, ModifierKeys != Keys.Shift, true, true, false);
@@ -1016,7 +1015,7 @@ namespace ObroVik.IE
 					Win32.SetFocus(this.hToolbar);
 					return Win32.S_FALSE;
 				}
-				case 117:
+				case (int)Keys.F6:
 					return Win32.S_FALSE;
 				default:
 					Win32.TranslateMessage(ref msg);

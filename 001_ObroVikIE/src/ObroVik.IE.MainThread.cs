@@ -400,7 +400,7 @@ internal class MainThreadWindows : IDisposable
       connected = false;
       // GWL_WNDPROC (-4) is set back to the saved procedure, so the parent window no longer calls
       // into this object's delegate after disconnecting.
-      Win32.SetWindowLong(this.hwndParent, -4, oldParentWndProc); // avoid  System.ExecutionEngineException was unhandled
+      Win32.SetWindowLong(this.hwndParent, Win32.GWL_WNDPROC, oldParentWndProc); // avoid  System.ExecutionEngineException was unhandled
     }
   }
 
