@@ -1296,8 +1296,7 @@ namespace ObroVik.IE
 				if(hkcrInprocServer32.CurrentKey != null)
 				{
 					bool exists = false;
-					string strCodeBase = string.Empty;
-					strCodeBase = (string)hkcrInprocServer32.CurrentKey.GetValue("CodeBase", string.Empty);
+					string strCodeBase = (string)hkcrInprocServer32.CurrentKey.GetValue("CodeBase", string.Empty);
 					if(strCodeBase == string.Empty)
 					{
 						strCodeBase = t.Assembly.CodeBase; 

@@ -69,9 +69,7 @@ namespace ObroVik.IE
 		/// </summary>
 		internal override byte GetStyle() 
 		{
-			byte s = base.GetStyle();
-			byte res = (byte)((s | 0x1) & (~0x10));
-			return res;
+			return (byte)((base.GetStyle() | 0x1) & (~0x10));
 		}
 
 		internal override bool HasChildren 

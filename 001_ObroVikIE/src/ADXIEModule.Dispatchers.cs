@@ -390,8 +390,7 @@ namespace ObroVik.IE
 						// and any failure goes to the error dialog.
 						if (index >= 0 && index < ieMod.Commands.Count)
 						{
-							object htmlDoc = null;
-							htmlDoc = htmlWindow.GetType().InvokeMember("document", BindingFlags.GetProperty, null, htmlWindow, null);
+							object htmlDoc = htmlWindow.GetType().InvokeMember("document", BindingFlags.GetProperty, null, htmlWindow, null);
 							ADXIECommandItem cmd = ieMod.Commands[index];
 							cmd.DoClick(htmlDoc);
 						}

@@ -792,15 +792,12 @@ namespace ObroVik.IE
 																	ADXIECommandBarAdvancedControl ctrl = ct as ADXIECommandBarAdvancedControl;
 																	if(ctrl.Control != null)
 																	{
-																		int x = Convert.ToInt32(cmd.PDisp.GetType().InvokeMember(
+																		ctrl.Control.Left = Convert.ToInt32(cmd.PDisp.GetType().InvokeMember(
 																			"GetButtonLeft", BindingFlags.InvokeMethod, null, cmd.PDisp, 
 																			new object[] {ctrl.Id} ));
-																		ctrl.Control.Left = x;
 																		// Centers the control vertically. With a bar 24 high
 																		// and a control 20 high: (24 - 20 + 1) / 2 = 2.
-																		int y = cmd.Height - ctrl.Control.Height + 1;
-																		y = y / 2;
-																		ctrl.Control.Top = y;
+																		ctrl.Control.Top = (cmd.Height - ctrl.Control.Height + 1) / 2;
 																		Win32.SetWindowLong(ctrl.Control.Handle, Win32.GWL_STYLE,
 																			Win32.GetWindowLong(ctrl.Control.Handle, Win32.GWL_STYLE) | Win32.WS_CHILD);
 																		Win32.SetParent(ctrl.Control.Handle, cmd.Handle);

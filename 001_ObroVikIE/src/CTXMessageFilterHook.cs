@@ -147,12 +147,9 @@ namespace ObroVik.IE
                     {
                         // The low 16 bits hold x and the high 16 bits hold y; lParam 0x00C80064
                         // gives x 100, y 200.
-                        int x = (short)(msg.lParam & 0xffff);
-                        int y = (msg.lParam >> 16);
-
                         POINT pt = new POINT();
-                        pt.x = x;
-                        pt.y = y;
+                        pt.x = (short)(msg.lParam & 0xffff);
+                        pt.y = msg.lParam >> 16;
 
                         int position = Win32.MenuItemFromPoint(this.hwnd, (IntPtr)this.hmenu, pt);
 

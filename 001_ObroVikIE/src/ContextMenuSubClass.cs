@@ -386,12 +386,11 @@ namespace ObroVik.IE
       this.marPopupAccelerator = this.marPopupItem;
       this.marPopupAccelerator.cxLeftWidth = this.marPopupAccelerator.cxRightWidth = 0;
 
-      Win32.MARGINS _marPopupText = this.marPopupItem;
+      this.marPopupText = this.marPopupItem;
       // Text margins put iPopupBorderSize on the right and iPopupBgBorderSize on the left. In
       // classic mode that is 20 and 2.
-      _marPopupText.cxRightWidth = this.iPopupBorderSize;
-      _marPopupText.cxLeftWidth = this.iPopupBgBorderSize;
-      this.marPopupText = _marPopupText;
+      this.marPopupText.cxRightWidth = this.iPopupBorderSize;
+      this.marPopupText.cxLeftWidth = this.iPopupBgBorderSize;
 
       // The check background's vertical margins are summed once, so layout can subtract them from
       // CheckSize.cY.
@@ -1082,11 +1081,9 @@ namespace ObroVik.IE
         {
           // lParam carries screen coordinates: X in the low word, Y in the high word. They are
           // converted to client coordinates before being passed to elementFromPoint.
-          int x = (short)(lParam & 0xffff);
-          int y = (lParam >> 16);
           POINT pt = new POINT();
-          pt.x = x;
-          pt.y = y;
+          pt.x = (short)(lParam & 0xffff);
+          pt.y = lParam >> 16;
           Win32.ScreenToClient(this.hwndIEServer, ref pt);
           this.menuLocation.X = pt.x;
           this.menuLocation.Y = pt.y;

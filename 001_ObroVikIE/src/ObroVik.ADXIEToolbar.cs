@@ -1238,8 +1238,7 @@ namespace ObroVik.IE
 				if (ipds.CurrentKey != null)
 				{
 					bool found = false;
-					string codeBase = string.Empty;
-					codeBase = (String)ipds.CurrentKey.GetValue("CodeBase", string.Empty);
+					string codeBase = (String)ipds.CurrentKey.GetValue("CodeBase", string.Empty);
 					if (codeBase == string.Empty)
 						codeBase = t.Assembly.CodeBase;
 					// A file: URL codebase is reduced to its folder, where adxloader.dll or

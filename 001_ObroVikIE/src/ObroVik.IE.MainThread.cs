@@ -1304,8 +1304,7 @@ internal class MainThreadWindows : IDisposable
             for(i = 0; i < ADXIEModule.CurrentInstance.Count; i++)
 						{
 							mainFormRef = ADXIEModule.CurrentInstance.GetValueList()[i] as ADXIEModule;
-              IntPtr hwndMainFormRef = mainFormRef.MainWindowHandle;
-              if(hwndMainFormRef.Equals(this.hwndIEFrame) && mainFormRef.IsTabActive())
+              if(mainFormRef.MainWindowHandle.Equals(this.hwndIEFrame) && mainFormRef.IsTabActive())
               {
                 hwndND = mainFormRef.NativeWindowHandle;
                 break;
@@ -1406,8 +1405,7 @@ internal class MainThreadWindows : IDisposable
                   for(i = 0; i < ADXIEModule.CurrentInstance.Count; i++)
                   {
                     mainFormRef = ADXIEModule.CurrentInstance.GetValueList()[i] as ADXIEModule;
-                    IntPtr hwndMainFormRef = mainFormRef.MainWindowHandle;
-                    if (hwndMainFormRef.Equals(this.hwndIEFrame) && mainFormRef.IsTabActive())
+                    if (mainFormRef.MainWindowHandle.Equals(this.hwndIEFrame) && mainFormRef.IsTabActive())
                     {
                       IntPtr hActiveMenu = IntPtr.Zero;
                       IntPtr hpint = IntPtr.Zero;
@@ -2171,8 +2169,7 @@ internal class MainThreadWindows : IDisposable
          for(i = 0; i < ADXIEModule.CurrentInstance.Count; i++)
 				 {
 					 mainFormRef = ADXIEModule.CurrentInstance.GetValueList()[i] as ADXIEModule;
-					 IntPtr hwndMainFormRef = mainFormRef.MainWindowHandle; 
-				   if(hwndMainFormRef.Equals(this.hwndIEFrame) && mainFormRef.IsTabActive())
+				   if(mainFormRef.MainWindowHandle.Equals(this.hwndIEFrame) && mainFormRef.IsTabActive())
 				 {
 						 Win32.PostMessage(mainFormRef.NativeWindowHandle, (uint)Win32.WM_ADXSELTAB, (IntPtr)0, (IntPtr)0);
 						 break;
@@ -2190,8 +2187,7 @@ internal class MainThreadWindows : IDisposable
           for(i = 0; i < ADXIEModule.CurrentInstance.Count; i++)
 					{
 					  mainFormRef = ADXIEModule.CurrentInstance.GetValueList()[i] as ADXIEModule;
-					  IntPtr hwndMainFormRef = mainFormRef.MainWindowHandle; 
-				     if(hwndMainFormRef.Equals(this.hwndIEFrame) && mainFormRef.IsTabActive())
+				     if(mainFormRef.MainWindowHandle.Equals(this.hwndIEFrame) && mainFormRef.IsTabActive())
 				   {
 					   Win32.PostMessage(mainFormRef.NativeWindowHandle, Win32.WM_ADXCLOSETAB, (IntPtr)0, (IntPtr)0);
 					   break;
@@ -2209,8 +2205,7 @@ internal class MainThreadWindows : IDisposable
               for(i = 0; i < ADXIEModule.CurrentInstance.Count; i++)
               {
                 mainFormRef = ADXIEModule.CurrentInstance.GetValueList()[i] as ADXIEModule;
-                IntPtr hwndMainFormRef = mainFormRef.MainWindowHandle; 
-                if(hwndMainFormRef.Equals(this.hwndIEFrame) && mainFormRef.IsTabActive())
+                if(mainFormRef.MainWindowHandle.Equals(this.hwndIEFrame) && mainFormRef.IsTabActive())
                 {
                   Win32.PostMessage(mainFormRef.NativeWindowHandle, Win32.WM_ADXBEFORENAVIGATETAB, (IntPtr)0, (IntPtr)0);
                   break;
@@ -2259,8 +2254,7 @@ internal class MainThreadWindows : IDisposable
           for(i = 0; i < ADXIEModule.CurrentInstance.Count; i++)
 					{
 						mainFormRef = ADXIEModule.CurrentInstance.GetValueList()[i] as ADXIEModule;
-            IntPtr hwndMainFormRef = mainFormRef.MainWindowHandle; 
-            if(hwndMainFormRef.Equals(this.hwndIEFrame) && mainFormRef.IsTabActive())
+            if(mainFormRef.MainWindowHandle.Equals(this.hwndIEFrame) && mainFormRef.IsTabActive())
 						{
 							// The click position is forwarded only to the active tab's module of
 							// this frame. The message then always continues to the previous window
