@@ -714,10 +714,10 @@ namespace ObroVik.IE
         private ADXIEError_EventHandler onError;
         private ADXIETabChanging_EventHandler onTabChanging;
         private ADXIETabChanged_EventHandler onTabChanged;
-        private EventHandler extraHandler1;
-        private EventHandler extraHandler2;
-        private EventHandler extraHandler3;
-        private EventHandler extraHandler4;
+        private EventHandler onTabMoved;
+        private EventHandler onTabActivated;
+        private EventHandler onTabCreated;
+        private EventHandler onTabClosed;
 
         private object htmlDocObj = null;
 	}

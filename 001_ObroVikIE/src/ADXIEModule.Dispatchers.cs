@@ -205,13 +205,13 @@ namespace ObroVik.IE
 
 			internal void DoError(object sender, System.Exception e)
 			{
-				string cs1 = "An error occured in the code of Add-in Express library. See 'Details' section to get more detailed information about the error.";
+				string strDetails = "An error occured in the code of Add-in Express library. See 'Details' section to get more detailed information about the error.";
 				// The dialog title names the runtime type of the sender, for example
 				// "ObroVik.IE.ADXIEModule+ADXIECommandDispatcher error: ...".
-				string cs2 = sender.GetType().FullName;
-				string cs3 = "{0} error: the Browser extension has fired an exception. ";
+				string senderType = sender.GetType().FullName;
+				string captionFormat = "{0} error: the Browser extension has fired an exception. ";
 				ObroVik.IE.OBDELIXExceptionManager.ShowDialog(
-					String.Format(cs3, cs2), cs1, e,
+					String.Format(captionFormat, senderType), strDetails, e,
 					MessageBoxButtons.OK, MessageBoxIcon.Hand, 
 					OBDELIXExceptionManager.UserErrorDefaultButton.Default);
 			}
@@ -230,39 +230,39 @@ namespace ObroVik.IE
 			/// <param name="t"><see cref="System.Type"/></param>
 			public static void RegisterIEContextMenuCommand(Type t)
 			{
-				bool isKey = false;
-				string cs1 = t.GUID.ToString("B");
-				OBDELIXRegistry rk1 = null;
+				bool forAllUsers = false;
+				string keyCLSID = t.GUID.ToString("B");
+				OBDELIXRegistry key = null;
 				try
 				{
 					// Registration writes to the machine-wide CLSID key when it already exists,
 					// and otherwise to the per-user Software\Classes key. Any failure is swallowed
 					// so registration continues.
-					using (OBDELIXRegistry rk2 = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + cs1, false))
+					using (OBDELIXRegistry hkcr = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + keyCLSID, false))
 					{
-						if (rk2.CurrentKey != null)
+						if (hkcr.CurrentKey != null)
 						{
-							isKey = true;
+							forAllUsers = true;
 						}
 					}
 
-					if (isKey)
+					if (forAllUsers)
 					{
-						using(rk1 = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + cs1, true))
+						using(key = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + keyCLSID, true))
 						{
-							if (rk1.CurrentKey != null)
+							if (key.CurrentKey != null)
 							{
-								ADXIEToolbar.SetInprocServer(rk1, t, t.FullName, "{184A2114-0FCB-4080-852C-F9C72581CBEA}");
+								ADXIEToolbar.SetInprocServer(key, t, t.FullName, "{184A2114-0FCB-4080-852C-F9C72581CBEA}");
 							}
 						}
 					}
 					else 
 					{
-						using (rk1 = OBDELIXRegistry.CurrentUser.OpenKey(@"Software\Classes\CLSID\" + cs1, true))
+						using (key = OBDELIXRegistry.CurrentUser.OpenKey(@"Software\Classes\CLSID\" + keyCLSID, true))
 						{
-							if (rk1.CurrentKey != null)
+							if (key.CurrentKey != null)
 							{
-								ADXIEToolbar.SetInprocServer(rk1, t, t.FullName, "{184A2114-0FCB-4080-852C-F9C72581CBEA}");
+								ADXIEToolbar.SetInprocServer(key, t, t.FullName, "{184A2114-0FCB-4080-852C-F9C72581CBEA}");
 							}
 						}
 					}
@@ -277,38 +277,38 @@ namespace ObroVik.IE
 			/// <param name="t"><see cref="System.Type"/></param>
 			public static void UnregisterIEContextMenuCommand(Type t)
 			{
-				bool isKey = false;
-				string cs1 = t.GUID.ToString("B");
-				OBDELIXRegistry rk1 = null;
+				bool forAllUsers = false;
+				string keyCLSID = t.GUID.ToString("B");
+				OBDELIXRegistry key = null;
 				try
 				{
-					using (OBDELIXRegistry rk2 = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + cs1, false))
+					using (OBDELIXRegistry hkcr = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + keyCLSID, false))
 					{
-						if (rk2.CurrentKey != null)
+						if (hkcr.CurrentKey != null)
 						{
-							isKey = true;
+							forAllUsers = true;
 						}
 					}
 
-					if (isKey)
+					if (forAllUsers)
 					{
-						using(rk1 = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + cs1, true))
+						using(key = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + keyCLSID, true))
 						{
-							if  (rk1.CurrentKey != null)
+							if  (key.CurrentKey != null)
 							{
 								// Only the ObjectType value is removed. Passing false means a
 								// missing value does not throw.
-								rk1.CurrentKey.DeleteValue("ObjectType", false);
+								key.CurrentKey.DeleteValue("ObjectType", false);
 							}							  
 						}
 					}
 					else 
 					{
-						using (rk1 = OBDELIXRegistry.CurrentUser.OpenKey(@"Software\Classes\CLSID\" + cs1, true))
+						using (key = OBDELIXRegistry.CurrentUser.OpenKey(@"Software\Classes\CLSID\" + keyCLSID, true))
 						{
-							if (rk1.CurrentKey != null)
+							if (key.CurrentKey != null)
 							{
-								rk1.CurrentKey.DeleteValue("ObjectType", false);
+								key.CurrentKey.DeleteValue("ObjectType", false);
 							}							  
 						}
 					}
@@ -365,11 +365,11 @@ namespace ObroVik.IE
 
 			internal void DoError(object sender, System.Exception e)
 			{
-				string cs1 = "An error occured in the code of Add-in Express library. See 'Details' section to get more detailed information about the error.";
-				string cs2 = sender.GetType().FullName;
-				string cs3 = "{0} error: the Browser extension has fired an exception. ";
+				string strDetails = "An error occured in the code of Add-in Express library. See 'Details' section to get more detailed information about the error.";
+				string senderType = sender.GetType().FullName;
+				string captionFormat = "{0} error: the Browser extension has fired an exception. ";
 				ObroVik.IE.OBDELIXExceptionManager.ShowDialog(
-					String.Format(cs3, cs2), cs1, e,
+					String.Format(captionFormat, senderType), strDetails, e,
 					MessageBoxButtons.OK, MessageBoxIcon.Hand, 
 					OBDELIXExceptionManager.UserErrorDefaultButton.Default);
 			}
@@ -421,40 +421,40 @@ namespace ObroVik.IE
 						// same thread reuse it.
 						if (!ADXIEModule.CurrentInstance.ContainsKey(currentThreadId))
 						{
-							bool isHuclassKey = false;
-							using(OBDELIXRegistry rk1 = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + cmbTag, false))
+							bool forAllUsers = false;
+							using(OBDELIXRegistry keySet = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + cmbTag, false))
 							{
-								if (rk1.CurrentKey != null)
+								if (keySet.CurrentKey != null)
 								{
-									isHuclassKey = true;
+									forAllUsers = true;
 								}
 							}
 
-							OBDELIXRegistry hkeyValue = null;
+							OBDELIXRegistry baseKey = null;
 							// If the CLSID is registered under the classes root, the module type
 							// name is read from the machine-wide Toolbar key; otherwise it is read
 							// from the per-user one.
-							if (isHuclassKey)
+							if (forAllUsers)
 							{
-								hkeyValue = OBDELIXRegistry.LocalMachine;
+								baseKey = OBDELIXRegistry.LocalMachine;
 							}
 							else 
 							{
-								hkeyValue = OBDELIXRegistry.CurrentUser;
+								baseKey = OBDELIXRegistry.CurrentUser;
 							}
 
-							using (OBDELIXRegistry rk1 = OBDELIXRegistry.OpenSubKey(hkeyValue, @"SOFTWARE\Microsoft\Internet Explorer\Toolbar", false))
+							using (OBDELIXRegistry keySet = OBDELIXRegistry.OpenSubKey(baseKey, @"SOFTWARE\Microsoft\Internet Explorer\Toolbar", false))
 							{
-								if (rk1.CurrentKey != null)
+								if (keySet.CurrentKey != null)
 								{
 									// The Toolbar key stores the module's type name under a value
 									// named by the toolbar tag. A missing value gives an empty
 									// name, GetType returns null for it, and no module is created.
-									string cs1 = (string)rk1.CurrentKey.GetValue(cmbTag, string.Empty);
-									Type t1 = this.GetType().Assembly.GetType(cs1, false);
-									if (t1 != null)
+									string moduleType = (string)keySet.CurrentKey.GetValue(cmbTag, string.Empty);
+									Type typeIEModule = this.GetType().Assembly.GetType(moduleType, false);
+									if (typeIEModule != null)
 									{
-										ADXIEModule.CurrentInstance[currentThreadId] = Activator.CreateInstance(t1) as ADXIEModule;
+										ADXIEModule.CurrentInstance[currentThreadId] = Activator.CreateInstance(typeIEModule) as ADXIEModule;
 									}
 								}
 							}
@@ -791,36 +791,36 @@ namespace ObroVik.IE
 			/// <param name="t"><see cref="System.Type"/></param>
 			public static void RegisterIECommand(Type t)
 			{
-				bool isKey = false;
-				string cs1 = t.GUID.ToString("B");
-				OBDELIXRegistry rk1 = null;
+				bool forAllUsers = false;
+				string keyCLSID = t.GUID.ToString("B");
+				OBDELIXRegistry key = null;
 				try
 				{
-					using (OBDELIXRegistry rk2 = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + cs1, false))
+					using (OBDELIXRegistry hkcr = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + keyCLSID, false))
 					{
-						if (rk2.CurrentKey != null)
+						if (hkcr.CurrentKey != null)
 						{
-							isKey = true;
+							forAllUsers = true;
 						}
 					}
 
-					if (isKey)
+					if (forAllUsers)
 					{
-						using(rk1 = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + cs1, true))
+						using(key = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + keyCLSID, true))
 						{
-							if (rk1.CurrentKey != null)
+							if (key.CurrentKey != null)
 							{
-								ADXIEToolbar.SetInprocServer(rk1, t, t.FullName, "{184A2114-0FCB-4080-852C-F9C72581CBEA}");
+								ADXIEToolbar.SetInprocServer(key, t, t.FullName, "{184A2114-0FCB-4080-852C-F9C72581CBEA}");
 							}
 						}
 					}
 					else 
 					{
-						using (rk1 = OBDELIXRegistry.CurrentUser.OpenKey(@"Software\Classes\CLSID\" + cs1, true))
+						using (key = OBDELIXRegistry.CurrentUser.OpenKey(@"Software\Classes\CLSID\" + keyCLSID, true))
 						{
-							if (rk1.CurrentKey != null)
+							if (key.CurrentKey != null)
 							{
-								ADXIEToolbar.SetInprocServer(rk1, t, t.FullName, "{184A2114-0FCB-4080-852C-F9C72581CBEA}");
+								ADXIEToolbar.SetInprocServer(key, t, t.FullName, "{184A2114-0FCB-4080-852C-F9C72581CBEA}");
 							}
 						}
 					}
@@ -835,36 +835,36 @@ namespace ObroVik.IE
 			/// <param name="t"><see cref="System.Type"/></param>
 			public static void UnregisterIECommand(Type t)
 			{
-				bool isKey = false;
-				string cs1 = t.GUID.ToString("B");
-				OBDELIXRegistry rk1 = null;
+				bool forAllUsers = false;
+				string keyCLSID = t.GUID.ToString("B");
+				OBDELIXRegistry key = null;
 				try
 				{
-					using (OBDELIXRegistry rk2 = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + cs1, false))
+					using (OBDELIXRegistry hkcr = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + keyCLSID, false))
 					{
-						if (rk2.CurrentKey != null)
+						if (hkcr.CurrentKey != null)
 						{
-							isKey = true;
+							forAllUsers = true;
 						}
 					}
 
-					if (isKey)
+					if (forAllUsers)
 					{
-						using(rk1 = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + cs1, true))
+						using(key = OBDELIXRegistry.ClassesRoot.OpenKey(@"CLSID\" + keyCLSID, true))
 						{
-							if  (rk1.CurrentKey != null)
+							if  (key.CurrentKey != null)
 							{
-								rk1.CurrentKey.DeleteValue("ObjectType", false);
+								key.CurrentKey.DeleteValue("ObjectType", false);
 							}							  
 						}
 					}
 					else 
 					{
-						using (rk1 = OBDELIXRegistry.CurrentUser.OpenKey(@"Software\Classes\CLSID\" + cs1, true))
+						using (key = OBDELIXRegistry.CurrentUser.OpenKey(@"Software\Classes\CLSID\" + keyCLSID, true))
 						{
-							if (rk1.CurrentKey != null)
+							if (key.CurrentKey != null)
 							{
-								rk1.CurrentKey.DeleteValue("ObjectType", false);
+								key.CurrentKey.DeleteValue("ObjectType", false);
 							}							  
 						}
 					}

@@ -584,7 +584,7 @@ namespace ObroVik.IE
 				{
 					// SetSite posts it once, when IE has attached the module to its new tab.
 					case (int)CheckTabChangedMessage:
-						owner.Raise(owner.extraHandler3, owner, EventArgs.Empty);
+						owner.Raise(owner.onTabCreated, owner, EventArgs.Empty);
 						break;
 					case TabCommandMessage:
 						owner.DoTabChange((uint)m.WParam.ToInt32());
@@ -628,16 +628,16 @@ namespace ObroVik.IE
 						owner.DoContextMenuClick((uint)m.WParam.ToInt32(), m.LParam.ToInt32());
 						break;
 					case Win32.WM_ADXSELTAB:
-						owner.Raise(owner.extraHandler2, owner, EventArgs.Empty);
+						owner.Raise(owner.onTabActivated, owner, EventArgs.Empty);
 						break;
 					case Win32.WM_ADXCLOSETAB:
-						owner.Raise(owner.extraHandler4, owner, EventArgs.Empty);
+						owner.Raise(owner.onTabClosed, owner, EventArgs.Empty);
 						break;
 					// The tab band's move of the active tab: begun, then done.
 					case Win32.WM_ADXBEFORENAVIGATETAB:
 						break;
 					case Win32.WM_ADXNAVIGATECOMPLETETAB:
-						owner.Raise(owner.extraHandler1, owner, EventArgs.Empty);
+						owner.Raise(owner.onTabMoved, owner, EventArgs.Empty);
 						break;
 					default:
 						if (m.Msg >= WM_USER)

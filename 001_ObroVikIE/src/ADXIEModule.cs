@@ -316,14 +316,14 @@ namespace ObroVik.IE
 			{
 				lock(this)
 				{
-					extraHandler1 += value;
+					onTabMoved += value;
 				}
 			}
 			remove
 			{
 				lock(this)
 				{
-					extraHandler1 -= value;
+					onTabMoved -= value;
 				}
 			}
 		}
@@ -335,14 +335,14 @@ namespace ObroVik.IE
 			{
 				lock(this)
 				{
-					extraHandler2 += value;
+					onTabActivated += value;
 				}
 			}
 			remove
 			{
 				lock(this)
 				{
-					extraHandler2 -= value;
+					onTabActivated -= value;
 				}
 			}
 		}
@@ -354,14 +354,14 @@ namespace ObroVik.IE
 			{
 				lock(this)
 				{
-					extraHandler3 += value;
+					onTabCreated += value;
 				}
 			}
 			remove
 			{
 				lock(this)
 				{
-					extraHandler3 -= value;
+					onTabCreated -= value;
 				}
 			}
 		}
@@ -373,14 +373,14 @@ namespace ObroVik.IE
 			{
 				lock(this)
 				{
-					extraHandler4 += value;
+					onTabClosed += value;
 				}
 			}
 			remove
 			{
 				lock(this)
 				{
-					extraHandler4 -= value;
+					onTabClosed -= value;
 				}
 			}
 		}
