@@ -17,131 +17,131 @@ namespace ObroVik.IE
 	{
 		internal sealed partial class ADXIEWebBrowserEvents2_SinkHelper : ADXIEWebBrowserEvents
 		{
-			public void OnVisible(bool flag1)
+			public void OnVisible(bool visible)
 			{
 				if (m_OnVisibleDelegate != null)
 				{
-					m_OnVisibleDelegate(flag1);
+					m_OnVisibleDelegate(visible);
 				}
 			}
 
-			public void PrintTemplateInstantiation(object obj1)
+			public void PrintTemplateInstantiation(object pDisp)
 			{
 				if (m_PrintTemplateInstantiationDelegate != null)
 				{
-					m_PrintTemplateInstantiationDelegate(obj1);
+					m_PrintTemplateInstantiationDelegate(pDisp);
 				}
 			}
 
-			public void PrintTemplateTeardown(object obj1)
+			public void PrintTemplateTeardown(object pDisp)
 			{
 				if (m_PrintTemplateTeardownDelegate != null)
 				{
-					m_PrintTemplateTeardownDelegate(obj1);
+					m_PrintTemplateTeardownDelegate(pDisp);
 				}
 			}
 
-			public void PrivacyImpactedStateChange(bool flag1)
+			public void PrivacyImpactedStateChange(bool impacted)
 			{
 				if (m_PrivacyImpactedStateChangeDelegate != null)
 				{
-					m_PrivacyImpactedStateChangeDelegate(flag1);
+					m_PrivacyImpactedStateChangeDelegate(impacted);
 				}
 			}
 
-			public void ProgressChange(int num1, int num2)
+			public void ProgressChange(int progress, int progressMax)
 			{
 				if (m_ProgressChangeDelegate != null)
 				{
-					m_ProgressChangeDelegate(num1, num2);
+					m_ProgressChangeDelegate(progress, progressMax);
 				}
 			}
 
-			public void PropertyChange(string text1)
+			public void PropertyChange(string property)
 			{
 				if (m_PropertyChangeDelegate != null) 
 				{
-					m_PropertyChangeDelegate(text1);
+					m_PropertyChangeDelegate(property);
 				}
 			}
 
-			public void SetSecureLockIcon(int num1)
+			public void SetSecureLockIcon(int secureLockIcon)
 			{
 				if (m_SetSecureLockIconDelegate != null) 
 				{
-					m_SetSecureLockIconDelegate(num1);
+					m_SetSecureLockIconDelegate(secureLockIcon);
 				}
 			}
 
-			public void StatusTextChange(string text1)
+			public void StatusTextChange(string text)
 			{
 				if (m_StatusTextChangeDelegate != null) 
 				{
-					m_StatusTextChangeDelegate(text1);
+					m_StatusTextChangeDelegate(text);
 				}
 			}
 
-			public void TitleChange(string text1)
+			public void TitleChange(string text)
 			{
 				if (m_TitleChangeDelegate != null) 
 				{
-					m_TitleChangeDelegate(text1);
+					m_TitleChangeDelegate(text);
 				}
 			}
 
-			public void UpdatePageStatus(object obj1, ref object objRef1, ref object objRef2)
+			public void UpdatePageStatus(object pDisp, ref object nPage, ref object fDone)
 			{
 				if (m_UpdatePageStatusDelegate != null)
 				{
-					m_UpdatePageStatusDelegate(obj1, ref objRef1, ref objRef2);
+					m_UpdatePageStatusDelegate(pDisp, ref nPage, ref fDone);
 				}
 			}
 
-			public void WindowClosing(bool flag1, ref bool flagRef1)
+			public void WindowClosing(bool isChildWindow, ref bool cancel)
 			{
 				if (m_WindowClosingDelegate != null) 
 				{
-					m_WindowClosingDelegate(flag1, ref flagRef1);
+					m_WindowClosingDelegate(isChildWindow, ref cancel);
 				}
 			}
 
-			public void WindowSetHeight(int num1)
+			public void WindowSetHeight(int height)
 			{
 				if (m_WindowSetHeightDelegate != null)
 				{
-					m_WindowSetHeightDelegate(num1);
+					m_WindowSetHeightDelegate(height);
 				}
 			}
 
-			public void WindowSetLeft(int num1)
+			public void WindowSetLeft(int left)
 			{
 				if (m_WindowSetLeftDelegate != null) 
 				{
-					m_WindowSetLeftDelegate(num1);
+					m_WindowSetLeftDelegate(left);
 				}
 			}
 
-			public void WindowSetResizable(bool flag1)
+			public void WindowSetResizable(bool resizable)
 			{
 				if (m_WindowSetResizableDelegate != null) 
 				{
-					m_WindowSetResizableDelegate(flag1);
+					m_WindowSetResizableDelegate(resizable);
 				}
 			}
 
-			public void WindowSetTop(int num1)
+			public void WindowSetTop(int top)
 			{
 				if (m_WindowSetTopDelegate != null)
 				{
-					m_WindowSetTopDelegate(num1);
+					m_WindowSetTopDelegate(top);
 				}
 			}
 
-			public void WindowSetWidth(int num1)
+			public void WindowSetWidth(int width)
 			{
 				if (m_WindowSetWidthDelegate != null)
 				{
-					m_WindowSetWidthDelegate(num1);
+					m_WindowSetWidthDelegate(width);
 				}
 			}
 

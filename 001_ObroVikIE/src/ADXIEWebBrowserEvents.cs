@@ -11,40 +11,40 @@ namespace ObroVik.IE
 	[ComImport, Guid("34A715A0-6587-11D0-924A-0020AFC7AC4D"), InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
 	public interface ADXIEWebBrowserEvents
 	{
-		[DispId(102)] void StatusTextChange(string text1);
-		[DispId(108)] void ProgressChange(int num1, int num2);
+		[DispId(102)] void StatusTextChange(string text);
+		[DispId(108)] void ProgressChange(int progress, int progressMax);
 		[DispId(105)] void CommandStateChange(int command, bool enable);
 		[DispId(106)] void DownloadBegin();
 		[DispId(104)] void DownloadComplete();
-		[DispId(113)] void TitleChange(string text1);
-		[DispId(112)] void PropertyChange(string text1);
+		[DispId(113)] void TitleChange(string text);
+		[DispId(112)] void PropertyChange(string property);
 		[DispId(250)] void BeforeNavigate2([MarshalAs(UnmanagedType.IDispatch)] object pDisp, ref object url, ref object flags,
 			ref object targetFrameName, ref object postData, ref object headers, ref bool cancel);
 		[DispId(251)] void NewWindow2([MarshalAs(UnmanagedType.IDispatch)] ref object ppDisp, ref bool cancel);
 		[DispId(252)] void NavigateComplete2([MarshalAs(UnmanagedType.IDispatch)] object pDisp, ref object url);
 		[DispId(259)] void DocumentComplete([MarshalAs(UnmanagedType.IDispatch)] object pDisp, ref object url);
 		[DispId(253)] void OnQuit();
-		[DispId(254)] void OnVisible(bool flag1);
+		[DispId(254)] void OnVisible(bool visible);
 		[DispId(255)] void OnToolBar(bool toolBar);
 		[DispId(256)] void OnMenuBar(bool menuBar);
 		[DispId(257)] void OnStatusBar(bool statusBar);
 		[DispId(258)] void OnFullScreen(bool fullScreen);
 		[DispId(260)] void OnTheaterMode(bool theaterMode);
-		[DispId(262)] void WindowSetResizable(bool flag1);
-		[DispId(264)] void WindowSetLeft(int num1);
-		[DispId(265)] void WindowSetTop(int num1);
-		[DispId(266)] void WindowSetWidth(int num1);
-		[DispId(267)] void WindowSetHeight(int num1);
-		[DispId(263)] void WindowClosing(bool flag1, ref bool flagRef1);
+		[DispId(262)] void WindowSetResizable(bool resizable);
+		[DispId(264)] void WindowSetLeft(int left);
+		[DispId(265)] void WindowSetTop(int top);
+		[DispId(266)] void WindowSetWidth(int width);
+		[DispId(267)] void WindowSetHeight(int height);
+		[DispId(263)] void WindowClosing(bool isChildWindow, ref bool cancel);
 		[DispId(268)] void ClientToHostWindow(ref int cx, ref int cy);
-		[DispId(269)] void SetSecureLockIcon(int num1);
+		[DispId(269)] void SetSecureLockIcon(int secureLockIcon);
 		[DispId(270)] void FileDownload(bool activeDocument, ref bool cancel);
 		[DispId(271)] void NavigateError([MarshalAs(UnmanagedType.IDispatch)] object pDisp, ref object url, ref object frame,
 			ref object statusCode, ref bool cancel);
-		[DispId(225)] void PrintTemplateInstantiation([MarshalAs(UnmanagedType.IDispatch)] object obj1);
-		[DispId(226)] void PrintTemplateTeardown([MarshalAs(UnmanagedType.IDispatch)] object obj1);
-		[DispId(227)] void UpdatePageStatus([MarshalAs(UnmanagedType.IDispatch)] object obj1, ref object objRef1, ref object objRef2);
-		[DispId(272)] void PrivacyImpactedStateChange(bool flag1);
+		[DispId(225)] void PrintTemplateInstantiation([MarshalAs(UnmanagedType.IDispatch)] object pDisp);
+		[DispId(226)] void PrintTemplateTeardown([MarshalAs(UnmanagedType.IDispatch)] object pDisp);
+		[DispId(227)] void UpdatePageStatus([MarshalAs(UnmanagedType.IDispatch)] object pDisp, ref object nPage, ref object fDone);
+		[DispId(272)] void PrivacyImpactedStateChange(bool impacted);
 		[DispId(273)] void NewWindow3([MarshalAs(UnmanagedType.IDispatch)] ref object ppDisp, ref bool cancel, uint dwFlags,
 			string bstrUrlContext, string bstrUrl);
 		[DispId(282)] void SetPhishingFilterStatus(int phishingFilterStatus);
