@@ -1009,31 +1009,31 @@ namespace ObroVik.IE
 
 		int IInputObject.HasFocusIO()
 		{
-			IntPtr ptr1 = Win32.GetFocus();
-			if(ptr1 != IntPtr.Zero)
+			IntPtr focusWnd = Win32.GetFocus();
+			if(focusWnd != IntPtr.Zero)
 			{
-				bool flag1 = false;
-				if(ptr1 == this.Handle)
+				bool found = false;
+				if(focusWnd == this.Handle)
 				{
-					flag1 = true;
+					found = true;
 				}
 				else
 				{
 					// Focus counts as the bar's when it is on the bar itself or on any window that
 					// has the bar somewhere up its parent chain.
-					IntPtr ptr2 = ptr1;
+					IntPtr pParent = focusWnd;
 					do
 					{
-						ptr2 = Win32.GetParent(ptr2);
-						if(ptr2 == this.Handle)
+						pParent = Win32.GetParent(pParent);
+						if(pParent == this.Handle)
 						{
-							flag1 = true;
+							found = true;
 							break;
 						}
 					}
-					while(ptr2 != IntPtr.Zero);
+					while(pParent != IntPtr.Zero);
 				}
-				if(flag1) 
+				if(found) 
 				{
 					return OBDELIXNativeMethods.S_OK;
 				}
@@ -1431,11 +1431,11 @@ namespace ObroVik.IE
 								// created it. Errors are swallowed so base.Dispose always runs.
 								if(ADXIEModule.CurrentInstance.ContainsKey(this.currentThread))
 								{
-									ADXIEModule an = ADXIEModule.CurrentInstance[this.currentThread] as ADXIEModule;
-									int j = an.Bars.IndexOf(this.GetType().FullName);
+									ADXIEModule currentModule = ADXIEModule.CurrentInstance[this.currentThread] as ADXIEModule;
+									int j = currentModule.Bars.IndexOf(this.GetType().FullName);
 									if(j != - 1)
 									{
-										an.Bars.RemoveAt(j);
+										currentModule.Bars.RemoveAt(j);
 									}
 								}
 							}
@@ -1491,15 +1491,15 @@ namespace ObroVik.IE
 							{
 								baseKey = OBDELIXRegistry.CurrentUser;
 							}
-							using(OBDELIXRegistry hkcuIEBars = OBDELIXRegistry.OpenSubKey(baseKey, @"Software\Microsoft\Internet Explorer\Explorer Bars", false))
+							using(OBDELIXRegistry explorerBarsKey = OBDELIXRegistry.OpenSubKey(baseKey, @"Software\Microsoft\Internet Explorer\Explorer Bars", false))
 							{
-								if(hkcuIEBars.CurrentKey != null)
+								if(explorerBarsKey.CurrentKey != null)
 								{
-									using(OBDELIXRegistry hkcuKeyCLSID = OBDELIXRegistry.OpenSubKey(hkcuIEBars, keyCLSID, false))
+									using(OBDELIXRegistry barKey = OBDELIXRegistry.OpenSubKey(explorerBarsKey, keyCLSID, false))
 									{
-										if(hkcuKeyCLSID.CurrentKey != null)
+										if(barKey.CurrentKey != null)
 										{
-											string moduleType = (string)hkcuKeyCLSID.CurrentKey.GetValue(string.Empty, string.Empty);
+											string moduleType = (string)barKey.CurrentKey.GetValue(string.Empty, string.Empty);
 											Type typeIEModule = this.GetType().Assembly.GetType(moduleType, false);
 											if(typeIEModule != null)
 											{

@@ -683,7 +683,7 @@ namespace ObroVik.IE
         private SortedList cmbByTag;
         private int hostWndHook;
         private int currentWndHook;
-        private int oldIEServerHookProc;
+        private int ieServerHook;
         /// <summary>
         /// A delegate handed to native code as a callback must stay referenced from managed code
         /// while native code may still call it. Otherwise the garbage collector can reclaim it and

@@ -837,7 +837,7 @@ namespace ObroVik.IE
 					DoError(this, ex);
 				}
 			}
-			return Win32.CallNextHookEx(oldIEServerHookProc, nCode, wParam, lParam);
+			return Win32.CallNextHookEx(ieServerHook, nCode, wParam, lParam);
 		}
 
 		#endregion

@@ -681,21 +681,21 @@ namespace ObroVik.IE
 					BandObjectSite = site as IServiceProviderCOM;
 					if(BandObjectSite != null)
 					{
-						Guid IID_IWebBrowserApp = ExplorerGUIDs.IID_IWebBrowserApp;
-						Guid IID_IUnknown = ExplorerGUIDs.IID_IUnknown;
+						Guid gSID = ExplorerGUIDs.IID_IWebBrowserApp;
+						Guid gIID = ExplorerGUIDs.IID_IUnknown;
 
 						//service of type IWebBrowserApp
 						object ppvObject = null;
 						try
 						{
-							BandObjectSite.QueryService(ref IID_IWebBrowserApp, ref IID_IUnknown, out ppvObject);
+							BandObjectSite.QueryService(ref gSID, ref gIID, out ppvObject);
 							if(ppvObject != null)
 							{
 								ieObj = ppvObject;
 								ppvObject = null;
-								IID_IWebBrowserApp = ExplorerGUIDs.IID_IShellBrowser;
-								IID_IUnknown = ExplorerGUIDs.IID_IOleWindow;
-								BandObjectSite.QueryService(ref IID_IWebBrowserApp, ref IID_IUnknown, out ppvObject);
+								gSID = ExplorerGUIDs.IID_IShellBrowser;
+								gIID = ExplorerGUIDs.IID_IOleWindow;
+								BandObjectSite.QueryService(ref gSID, ref gIID, out ppvObject);
 								if(ppvObject != null)
 								{
 									IOleWindow wnd = ppvObject as IOleWindow;
@@ -929,7 +929,7 @@ namespace ObroVik.IE
                                     // The GCHandle keeps the delegate from being collected while
                                     // native code still holds the hook procedure.
                                     ieServerProcHandle = GCHandle.Alloc(ieServerHookProc);
-                                    oldIEServerHookProc = Win32.SetWindowsHookEx(Win32.WH_CALLWNDPROC, ieServerHookProc,
+                                    ieServerHook = Win32.SetWindowsHookEx(Win32.WH_CALLWNDPROC, ieServerHookProc,
                                         IntPtr.Zero, this.currentThread);
                                 }
 
@@ -1005,11 +1005,11 @@ namespace ObroVik.IE
 
 		private int CheckIEVersion()
 		{
-			using(OBDELIXRegistry CUReg = OBDELIXRegistry.LocalMachine.OpenKey("Software\\Microsoft\\Internet Explorer", false))
+			using(OBDELIXRegistry key = OBDELIXRegistry.LocalMachine.OpenKey("Software\\Microsoft\\Internet Explorer", false))
 			{
-				if (CUReg.CurrentKey != null)
+				if (key.CurrentKey != null)
 				{
-					string ver = (string)CUReg.CurrentKey.GetValue("Version", string.Empty);
+					string ver = (string)key.CurrentKey.GetValue("Version", string.Empty);
 					if(!string.IsNullOrEmpty(ver))
 					{
 						string[] vers = ver.Split(new char[]{'.'});

@@ -999,10 +999,10 @@ namespace ObroVik.IE
                         Win32.UnhookWindowsHookEx(currentWndHook);
                         currentWndHook = 0;
                     }
-                    if (oldIEServerHookProc != 0)
+                    if (ieServerHook != 0)
                     {
-                        Win32.UnhookWindowsHookEx(oldIEServerHookProc);
-                        oldIEServerHookProc = 0;
+                        Win32.UnhookWindowsHookEx(ieServerHook);
+                        ieServerHook = 0;
                     }
                     if (ctxSubClass != null)
                     {

@@ -841,12 +841,12 @@ namespace ObroVik.IE
 					if (this.BandObjectSite != null)
 					{
 						IServiceProviderCOM bandObjectSite = (IServiceProviderCOM)this.BandObjectSite;
-						Guid guid1 = ExplorerGUIDs.IID_IWebBrowserApp;
-						Guid guid2 = ExplorerGUIDs.IID_IUnknown;
+						Guid gSID = ExplorerGUIDs.IID_IWebBrowserApp;
+						Guid gIID = ExplorerGUIDs.IID_IUnknown;
 						object objUnknown;
 						try
 						{
-							bandObjectSite.QueryService(ref guid1, ref guid2, out objUnknown);
+							bandObjectSite.QueryService(ref gSID, ref gIID, out objUnknown);
 							if (objUnknown != null)
 							{
 								this.ieObj = objUnknown;
@@ -1195,15 +1195,15 @@ namespace ObroVik.IE
 			// A CLSID key already present under HKCR means registration was made for all users.
 			// Otherwise the per-user Software\Classes branch is updated.
 			bool forAllUsers = false;
-			string slsid = t.GUID.ToString("B");
-			using (OBDELIXRegistry keySet = OBDELIXRegistry.ClassesRoot.OpenKey("CLSID\\" + slsid, false))
+			string keyCLSID = t.GUID.ToString("B");
+			using (OBDELIXRegistry keySet = OBDELIXRegistry.ClassesRoot.OpenKey("CLSID\\" + keyCLSID, false))
 			{
 				if (keySet.CurrentKey != null)
 					forAllUsers = true;
 			}
 			if (forAllUsers)
 			{
-				using (OBDELIXRegistry key = OBDELIXRegistry.ClassesRoot.OpenKey("CLSID\\" + slsid, true))
+				using (OBDELIXRegistry key = OBDELIXRegistry.ClassesRoot.OpenKey("CLSID\\" + keyCLSID, true))
 				{
 					if (key.CurrentKey != null)
 					{
@@ -1218,7 +1218,7 @@ namespace ObroVik.IE
 			}
 			else
 			{
-				using (OBDELIXRegistry key = OBDELIXRegistry.CurrentUser.OpenKey("Software\\Classes\\CLSID\\" + slsid, true))
+				using (OBDELIXRegistry key = OBDELIXRegistry.CurrentUser.OpenKey("Software\\Classes\\CLSID\\" + keyCLSID, true))
 				{
 					if (key.CurrentKey != null)
 					{
@@ -1293,8 +1293,8 @@ namespace ObroVik.IE
 		internal static void UnregisterIEToolBarInternal(Type t)
 		{
 			bool forAllUsers = false;
-			string slsid = t.GUID.ToString("B");
-			using (OBDELIXRegistry key = OBDELIXRegistry.ClassesRoot.OpenKey("CLSID\\" + slsid, false))
+			string keyCLSID = t.GUID.ToString("B");
+			using (OBDELIXRegistry key = OBDELIXRegistry.ClassesRoot.OpenKey("CLSID\\" + keyCLSID, false))
 			{
 				if (key.CurrentKey != null)
 					forAllUsers = true;
@@ -1309,7 +1309,7 @@ namespace ObroVik.IE
 					{
 						try
 						{ 
-							key.CurrentKey.DeleteSubKeyTree(slsid);
+							key.CurrentKey.DeleteSubKeyTree(keyCLSID);
 						}
 						catch{}
 					}
@@ -1323,7 +1323,7 @@ namespace ObroVik.IE
 					{
 						try
 						{ 
-							key.CurrentKey.DeleteSubKeyTree(slsid);
+							key.CurrentKey.DeleteSubKeyTree(keyCLSID);
 						}
 						catch{}
 					}
@@ -1400,22 +1400,22 @@ namespace ObroVik.IE
 					if (!ADXIEModule.CurrentInstance.ContainsKey(currentThread))
 					{
 						bool forAllUsers = false;
-						string slsid = this.GetType().GUID.ToString("B");
-						using (OBDELIXRegistry keySet = OBDELIXRegistry.ClassesRoot.OpenKey("CLSID\\" + slsid, false))
+						string keyCLSID = this.GetType().GUID.ToString("B");
+						using (OBDELIXRegistry keySet = OBDELIXRegistry.ClassesRoot.OpenKey("CLSID\\" + keyCLSID, false))
 						{
 							if (keySet.CurrentKey != null)
 								forAllUsers = true;
 						}
-						OBDELIXRegistry lm = null;
+						OBDELIXRegistry baseKey = null;
 						if (forAllUsers)
-							lm = OBDELIXRegistry.LocalMachine;
+							baseKey = OBDELIXRegistry.LocalMachine;
 						else
-							lm = OBDELIXRegistry.CurrentUser;
-						using (OBDELIXRegistry keySet = OBDELIXRegistry.OpenSubKey(lm, "SOFTWARE\\Microsoft\\Internet Explorer\\Toolbar", false))
+							baseKey = OBDELIXRegistry.CurrentUser;
+						using (OBDELIXRegistry keySet = OBDELIXRegistry.OpenSubKey(baseKey, "SOFTWARE\\Microsoft\\Internet Explorer\\Toolbar", false))
 						{
 							if (keySet.CurrentKey != null)
 							{
-								string obdelixModuleClass = (string)keySet.CurrentKey.GetValue(slsid, string.Empty);
+								string obdelixModuleClass = (string)keySet.CurrentKey.GetValue(keyCLSID, string.Empty);
 								Type tModule = this.GetType().Assembly.GetType(obdelixModuleClass, false);
 								if (tModule != null)
 									ADXIEModule.CurrentInstance[currentThread] = System.Activator.CreateInstance(tModule) as ADXIEModule;
