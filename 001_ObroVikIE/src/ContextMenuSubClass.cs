@@ -1431,15 +1431,15 @@ namespace ObroVik.IE
         this.itemId = -1;
         // For WM_MENUSELECT the high word of wParam carries the menu flags. 0xFFFF there means the
         // menu is closing and no item is selected.
-        uint uiATPMode = ((uint)wParam >> 16);
-        if (uiATPMode != 0xFFFF)
+        uint uFlags = ((uint)wParam >> 16);
+        if (uFlags != 0xFFFF)
         {
           int wIDCmd = (wParam & 0xffff);
           Win32.MENUITEMINFO mii = new Win32.MENUITEMINFO();
           mii.cbSize = (uint)Marshal.SizeOf(typeof(Win32.MENUITEMINFO));
           // For a normal item the low word is already the command id. For a popup item it is a
           // position, so the real id is read with GetMenuItemInfo by position.
-          if ((uiATPMode & Win32.MF_POPUP) != Win32.MF_POPUP)
+          if ((uFlags & Win32.MF_POPUP) != Win32.MF_POPUP)
           {
             this.itemId = wIDCmd;
             if (this.msgHook != null)
@@ -1458,28 +1458,28 @@ namespace ObroVik.IE
           }
           // Separators and ids outside this instance's range are skipped, so the status text
           // changes only for custom commands.
-          if (wIDCmd >= this.startId && wIDCmd <= this.endId && (uiATPMode & Win32.MFT_SEPARATOR) == 0)
+          if (wIDCmd >= this.startId && wIDCmd <= this.endId && (uFlags & Win32.MFT_SEPARATOR) == 0)
           {
             mii.fMask = Win32.MIIM_DATA;
 
             // Get the menu item ptr
             if (Win32.GetMenuItemInfo(new IntPtr(lParam), (uint)wIDCmd, false, ref mii))
             {
-              String traceMessage = String.Empty;
+              String description = String.Empty;
               if (mii.dwItemData != IntPtr.Zero)
               {
                 // dwItemData points at a block whose pointer-sized field at offset 4 holds the
                 // status text. The read uses 32-bit arithmetic, so it assumes a 32-bit process; in
                 // a 64-bit process the address would be truncated.
-                IntPtr tmpPtr = (IntPtr)Marshal.ReadInt32((IntPtr)(mii.dwItemData.ToInt32() + 4));
-                if (tmpPtr != IntPtr.Zero)
+                IntPtr ptrDescription = (IntPtr)Marshal.ReadInt32((IntPtr)(mii.dwItemData.ToInt32() + 4));
+                if (ptrDescription != IntPtr.Zero)
                 {
-                  traceMessage = System.Runtime.InteropServices.Marshal.PtrToStringAuto(tmpPtr);
+                  description = System.Runtime.InteropServices.Marshal.PtrToStringAuto(ptrDescription);
                 }
               }
               // An item without data or text still reports an empty string, which clears the
               // status bar while a custom item is highlighted.
-              this.module.ChangeStatusText(traceMessage);
+              this.module.ChangeStatusText(description);
             }
           }
         }

@@ -271,7 +271,7 @@ internal class MainThreadWindows : IDisposable
   }
 
   /// <include file='CodeDoc/ObroVik.IE.MainThreadWindows.xml' path='CodeDoc/method[@name="MainThreadWindows.ConnectToMainWindow"]/*' />
-  public IntPtr ConnectToMainWindow(IntPtr hwnd, int hativeHandle, bool tabbedBrowsing, bool quickTabs, bool handleShortcuts, bool commands, int ieVersion)
+  public IntPtr ConnectToMainWindow(IntPtr hwnd, int nativeHandle, bool tabbedBrowsing, bool quickTabs, bool handleShortcuts, bool commands, int ieVersion)
   {
     // Only the first call installs the hook and subclasses. Later calls only request the Quick
     // Tabs lookup for the given handle. Either way the return value is the tab band's
@@ -385,7 +385,7 @@ internal class MainThreadWindows : IDisposable
 				// The handle goes into the second int of lpSubClassID, after the domain id, for
 				// the handler of WM_ADXTHREADGETQUICKTAB. The request is made only while neither
 				// the view window nor its accessible button is known yet.
-				Marshal.WriteInt32((IntPtr)(lpSubClassID.ToInt32() + 4), hativeHandle);
+				Marshal.WriteInt32((IntPtr)(lpSubClassID.ToInt32() + 4), nativeHandle);
 				Win32.PostMessage(this.hwndParent, Win32.WM_ADXTHREADGETQUICKTAB, IntPtr.Zero, this.lpSubClassID);
 			}
     }
@@ -778,8 +778,8 @@ internal class MainThreadWindows : IDisposable
             // AppDomain id and its second int is the command id. The block is freed in the finally
             // clause only when the id matches this domain. For other domains it passes on
             // unchanged.
-            int lpCookiePtr = Marshal.ReadInt32((IntPtr)lParam);
-            if(this.domainID == lpCookiePtr)
+            int cookie = Marshal.ReadInt32((IntPtr)lParam);
+            if(this.domainID == cookie)
             {
               try
               {
@@ -817,8 +817,8 @@ internal class MainThreadWindows : IDisposable
             {
               lock(CurrentInstance)
               {
-                int lpCookiePtr = Marshal.ReadInt32((IntPtr)lParam);
-                if(this.domainID == lpCookiePtr)
+                int cookie = Marshal.ReadInt32((IntPtr)lParam);
+                if(this.domainID == cookie)
                 {
                   try
                   {
@@ -826,11 +826,11 @@ internal class MainThreadWindows : IDisposable
                     if(CommandsInfo.Contains(command))
                     {
                       ADXIECommandInfo commandInfo = (ADXIECommandInfo)CommandsInfo[command];
-                      bool setEnabled = wParam == 1 ? true : false;
+                      bool setChecked = wParam == 1 ? true : false;
                       int state = Win32.SendMessage(hwnd, Win32.TB_GETSTATE, command, 0);
                       if(state != -1)
                       {
-                        if(setEnabled)
+                        if(setChecked)
                           state |= (int)Win32.TBSTATE.TBSTATE_PRESSED;
                         else
                           state ^= (int)Win32.TBSTATE.TBSTATE_PRESSED;
@@ -856,8 +856,8 @@ internal class MainThreadWindows : IDisposable
               {
                 lock(CurrentInstance)
                 {
-                  int lpCookiePtr = Marshal.ReadInt32((IntPtr)lParam);
-                  if(this.domainID == lpCookiePtr)
+                  int cookie = Marshal.ReadInt32((IntPtr)lParam);
+                  if(this.domainID == cookie)
                   {
                     try
                     {
@@ -895,8 +895,8 @@ internal class MainThreadWindows : IDisposable
                 {
                   lock(CurrentInstance)
                   {
-                    int lpCookiePtr = Marshal.ReadInt32((IntPtr)lParam);
-                    if(this.domainID == lpCookiePtr)
+                    int cookie = Marshal.ReadInt32((IntPtr)lParam);
+                    if(this.domainID == cookie)
                     {
                       try
                       {
@@ -927,8 +927,8 @@ internal class MainThreadWindows : IDisposable
                   {
                     lock(CurrentInstance)
                     {
-                      int lpCookiePtr = Marshal.ReadInt32((IntPtr)lParam);
-                      if(this.domainID == lpCookiePtr)
+                      int cookie = Marshal.ReadInt32((IntPtr)lParam);
+                      if(this.domainID == cookie)
                       {
                         try
                         {
@@ -938,19 +938,19 @@ internal class MainThreadWindows : IDisposable
                             ADXIECommandInfo commandInfo = (ADXIECommandInfo)CommandsInfo[command];
                             bool showText = wParam == 1 ? true : false;
 
-                            Win32.TBBUTTONINFO lParamResib = new Win32.TBBUTTONINFO();
-                            lParamResib.cbSize = Marshal.SizeOf(typeof(Win32.TBBUTTONINFO));
-                            lParamResib.dwMask = (uint)Win32.TBIF.TBIF_STYLE;
+                            Win32.TBBUTTONINFO buttonInfo = new Win32.TBBUTTONINFO();
+                            buttonInfo.cbSize = Marshal.SizeOf(typeof(Win32.TBBUTTONINFO));
+                            buttonInfo.dwMask = (uint)Win32.TBIF.TBIF_STYLE;
 
-                            if (Win32.SendMessage(hwnd, Win32.TB_GETBUTTONINFO, (uint)command, ref lParamResib) != -1)
+                            if (Win32.SendMessage(hwnd, Win32.TB_GETBUTTONINFO, (uint)command, ref buttonInfo) != -1)
                             {
-                              byte tbStyle = lParamResib.fsStyle;
+                              byte tbStyle = buttonInfo.fsStyle;
                               if (showText)
                                 tbStyle |= (byte)Win32.TBSTYLE.BTNS_SHOWTEXT;
                               else
                                 tbStyle ^= (byte)Win32.TBSTYLE.BTNS_SHOWTEXT;
-                              lParamResib.fsStyle = tbStyle;
-                              if (Win32.SendMessage(hwnd, Win32.TB_SETBUTTONINFO, (uint)command, ref lParamResib) != 0)
+                              buttonInfo.fsStyle = tbStyle;
+                              if (Win32.SendMessage(hwnd, Win32.TB_SETBUTTONINFO, (uint)command, ref buttonInfo) != 0)
                               {
                                 int buttonState = Win32.SendMessage(hwnd, Win32.TB_GETSTATE, command, 0);
                                 if (buttonState != -1)
@@ -987,8 +987,8 @@ internal class MainThreadWindows : IDisposable
                   {
                     lock(CurrentInstance)
                     {
-                      int lpCookiePtr = Marshal.ReadInt32((IntPtr)lParam);
-                      if(this.domainID == lpCookiePtr)
+                      int cookie = Marshal.ReadInt32((IntPtr)lParam);
+                      if(this.domainID == cookie)
                       {
                         try
                         {
@@ -998,13 +998,13 @@ internal class MainThreadWindows : IDisposable
                             ADXIECommandInfo commandInfo = (ADXIECommandInfo)CommandsInfo[command];
                             ADXIECommandStyle style = (ADXIECommandStyle)wParam;
 
-                            Win32.TBBUTTONINFO lParamResib = new Win32.TBBUTTONINFO();
-                            lParamResib.cbSize = Marshal.SizeOf(typeof(Win32.TBBUTTONINFO));
-                            lParamResib.dwMask = (uint)Win32.TBIF.TBIF_STYLE;
+                            Win32.TBBUTTONINFO buttonInfo = new Win32.TBBUTTONINFO();
+                            buttonInfo.cbSize = Marshal.SizeOf(typeof(Win32.TBBUTTONINFO));
+                            buttonInfo.dwMask = (uint)Win32.TBIF.TBIF_STYLE;
 
-                            if (Win32.SendMessage(hwnd, Win32.TB_GETBUTTONINFO, (uint)command, ref lParamResib) != -1)
+                            if (Win32.SendMessage(hwnd, Win32.TB_GETBUTTONINFO, (uint)command, ref buttonInfo) != -1)
                             {
-                              byte tbStyle = lParamResib.fsStyle;
+                              byte tbStyle = buttonInfo.fsStyle;
 
                               // Only one of check, whole-dropdown or dropdown is cleared, the
                               // first one found set, before the requested style bit is added.
@@ -1021,8 +1021,8 @@ internal class MainThreadWindows : IDisposable
                                 tbStyle |= (byte)Win32.TBSTYLE.BTNS_WHOLEDROPDOWN;
                               else if (style == ADXIECommandStyle.csDropDown)
                                 tbStyle |= (byte)Win32.TBSTYLE.BTNS_DROPDOWN;
-                              lParamResib.fsStyle = tbStyle;
-                              if (Win32.SendMessage(hwnd, Win32.TB_SETBUTTONINFO, (uint)command, ref lParamResib) != 0)
+                              buttonInfo.fsStyle = tbStyle;
+                              if (Win32.SendMessage(hwnd, Win32.TB_SETBUTTONINFO, (uint)command, ref buttonInfo) != 0)
                               {
                                 int buttonState = Win32.SendMessage(hwnd, Win32.TB_GETSTATE, command, 0);
                                 if (buttonState != -1)
@@ -1056,8 +1056,8 @@ internal class MainThreadWindows : IDisposable
                     {
                       lock(CurrentInstance)
                       {
-                        int lpCookiePtr = Marshal.ReadInt32((IntPtr)lParam);
-                        if(this.domainID == lpCookiePtr)
+                        int cookie = Marshal.ReadInt32((IntPtr)lParam);
+                        if(this.domainID == cookie)
                         {
                           try
                           {
@@ -1068,16 +1068,16 @@ internal class MainThreadWindows : IDisposable
 
                               string text = wParam == 0 ? string.Empty : Marshal.PtrToStringAuto((IntPtr)wParam);
 
-                              Win32.TBBUTTONINFO lParamResib = new Win32.TBBUTTONINFO();
-                              lParamResib.cbSize = Marshal.SizeOf(typeof(Win32.TBBUTTONINFO));
-                              lParamResib.dwMask = (uint)Win32.TBIF.TBIF_TEXT;
-                              lParamResib.cchText = text.Length;
-                              lParamResib.pszText = Marshal.StringToHGlobalAuto(text);
+                              Win32.TBBUTTONINFO buttonInfo = new Win32.TBBUTTONINFO();
+                              buttonInfo.cbSize = Marshal.SizeOf(typeof(Win32.TBBUTTONINFO));
+                              buttonInfo.dwMask = (uint)Win32.TBIF.TBIF_TEXT;
+                              buttonInfo.cchText = text.Length;
+                              buttonInfo.pszText = Marshal.StringToHGlobalAuto(text);
                               // The text is copied twice. One copy, sized cchText characters, is
                               // passed to the toolbar. The other copy replaces the previous
                               // iString in CommandsInfo, and the old one is freed only once the
                               // toolbar has accepted the change.
-                              if (Win32.SendMessage(hwnd, Win32.TB_SETBUTTONINFO, (uint)command, ref lParamResib) != 0)
+                              if (Win32.SendMessage(hwnd, Win32.TB_SETBUTTONINFO, (uint)command, ref buttonInfo) != 0)
                               {
                                 if (commandInfo.btn.iString != 0)
                                   Marshal.FreeHGlobal((IntPtr)commandInfo.btn.iString);
@@ -1101,8 +1101,8 @@ internal class MainThreadWindows : IDisposable
                       {
                         lock(CurrentInstance)
                         {
-                          int lpCookiePtr = Marshal.ReadInt32((IntPtr)lParam);
-                          if(this.domainID == lpCookiePtr)
+                          int cookie = Marshal.ReadInt32((IntPtr)lParam);
+                          if(this.domainID == cookie)
                           {
                             try
                             {
@@ -1110,9 +1110,9 @@ internal class MainThreadWindows : IDisposable
                               if (CommandsInfo.Contains(command))
                               {
                                 ADXIECommandInfo commandInfo = (ADXIECommandInfo)CommandsInfo[command];
-                                Win32.TBBUTTONINFO lParamResib = new Win32.TBBUTTONINFO();
-                                lParamResib.cbSize = Marshal.SizeOf(typeof(Win32.TBBUTTONINFO));
-                                lParamResib.dwMask = (uint)Win32.TBIF.TBIF_IMAGE;
+                                Win32.TBBUTTONINFO buttonInfo = new Win32.TBBUTTONINFO();
+                                buttonInfo.cbSize = Marshal.SizeOf(typeof(Win32.TBBUTTONINFO));
+                                buttonInfo.dwMask = (uint)Win32.TBIF.TBIF_IMAGE;
                                 // A negative wParam means no custom image, and the button shows
                                 // the default face from defaultImageIndex.
                                 commandInfo.normalImage = wParam;
@@ -1120,9 +1120,9 @@ internal class MainThreadWindows : IDisposable
                                   commandInfo.btn.iBitmap = commandInfo.defaultImageIndex + commandInfo.normalImage + 1;
                                 else
                                   commandInfo.btn.iBitmap = commandInfo.defaultImageIndex;
-                                lParamResib.iImage = commandInfo.btn.iBitmap;
+                                buttonInfo.iImage = commandInfo.btn.iBitmap;
 
-                                if (Win32.SendMessage(hwnd, Win32.TB_SETBUTTONINFO, (uint)command, ref lParamResib) != 0)
+                                if (Win32.SendMessage(hwnd, Win32.TB_SETBUTTONINFO, (uint)command, ref buttonInfo) != 0)
                                   CommandsInfo[command] = commandInfo;
                                 return 1;
                               }
@@ -1139,8 +1139,8 @@ internal class MainThreadWindows : IDisposable
                         {
                           lock(CurrentInstance)
                           {
-                            int lpCookiePtr = Marshal.ReadInt32((IntPtr)lParam);
-                            if(this.domainID == lpCookiePtr)
+                            int cookie = Marshal.ReadInt32((IntPtr)lParam);
+                            if(this.domainID == cookie)
                             {
                               try
                               {
@@ -1148,16 +1148,16 @@ internal class MainThreadWindows : IDisposable
                                 if (CommandsInfo.Contains(command))
                                 {
                                   ADXIECommandInfo commandInfo = (ADXIECommandInfo)CommandsInfo[command];
-                                  Win32.TBBUTTONINFO lParamResib = new Win32.TBBUTTONINFO();
-                                  lParamResib.cbSize = Marshal.SizeOf(typeof(Win32.TBBUTTONINFO));
-                                  lParamResib.dwMask = (uint)Win32.TBIF.TBIF_IMAGE;
+                                  Win32.TBBUTTONINFO buttonInfo = new Win32.TBBUTTONINFO();
+                                  buttonInfo.cbSize = Marshal.SizeOf(typeof(Win32.TBBUTTONINFO));
+                                  buttonInfo.dwMask = (uint)Win32.TBIF.TBIF_IMAGE;
                                   commandInfo.largeImage = wParam;
                                   if (commandInfo.largeImage > -1)
                                     commandInfo.btn.iBitmap = commandInfo.defaultImageIndex + commandInfo.largeImage + 1;
                                   else
                                     commandInfo.btn.iBitmap = commandInfo.defaultImageIndex;
-                                  lParamResib.iImage = commandInfo.btn.iBitmap;
-                                  if (Win32.SendMessage(hwnd, Win32.TB_SETBUTTONINFO, (uint)command, ref lParamResib) != 0)
+                                  buttonInfo.iImage = commandInfo.btn.iBitmap;
+                                  if (Win32.SendMessage(hwnd, Win32.TB_SETBUTTONINFO, (uint)command, ref buttonInfo) != 0)
                                     CommandsInfo[command] = commandInfo;
                                   return 1;
                                 }
@@ -1196,11 +1196,11 @@ internal class MainThreadWindows : IDisposable
                                       // The item data points at a structure whose second int, at
                                       // offset 4, points to a string. That string is shown on the
                                       // status bar while the item is highlighted.
-                                      IntPtr ptrItemID = (IntPtr)Marshal.ReadInt32((IntPtr)((int)mmenuItem.dwItemData + 4));
-                                      if (ptrItemID != IntPtr.Zero)
+                                      IntPtr ptrDescription = (IntPtr)Marshal.ReadInt32((IntPtr)((int)mmenuItem.dwItemData + 4));
+                                      if (ptrDescription != IntPtr.Zero)
                                       {
-                                        string itemID = Marshal.PtrToStringAuto(ptrItemID);
-                                        SetStatusText(itemID);
+                                        string description = Marshal.PtrToStringAuto(ptrDescription);
+                                        SetStatusText(description);
                                       }
                                     }
                                   }
@@ -1215,11 +1215,11 @@ internal class MainThreadWindows : IDisposable
                                   {
                                     if (mmenuItem.dwItemData != IntPtr.Zero)
                                     {
-                                      IntPtr ptrItemID = (IntPtr)Marshal.ReadInt32((IntPtr)((int)mmenuItem.dwItemData + 4));
-                                      if (ptrItemID != IntPtr.Zero)
+                                      IntPtr ptrDescription = (IntPtr)Marshal.ReadInt32((IntPtr)((int)mmenuItem.dwItemData + 4));
+                                      if (ptrDescription != IntPtr.Zero)
                                       {
-                                        string itemID = Marshal.PtrToStringAuto(ptrItemID);
-                                        SetStatusText(itemID);
+                                        string description = Marshal.PtrToStringAuto(ptrDescription);
+                                        SetStatusText(description);
                                       }
                                     }
                                   }
@@ -1343,14 +1343,14 @@ internal class MainThreadWindows : IDisposable
                 if(index != this.activeCommand)
                 {
                   activeCommand = index;
-                  Win32.TBBUTTONINFO lParamResib = new Win32.TBBUTTONINFO();
-                  lParamResib.cbSize = Marshal.SizeOf(lParamResib);
-                  lParamResib.dwMask = (uint)Win32.TBIF.TBIF_STYLE;
+                  Win32.TBBUTTONINFO buttonInfo = new Win32.TBBUTTONINFO();
+                  buttonInfo.cbSize = Marshal.SizeOf(buttonInfo);
+                  buttonInfo.dwMask = (uint)Win32.TBIF.TBIF_STYLE;
 
-                  if (Win32.SendMessage(nmHdr.hwndFrom, Win32.TB_GETBUTTONINFO, (uint)nmToolBar.idNew, ref lParamResib) >= 0)
+                  if (Win32.SendMessage(nmHdr.hwndFrom, Win32.TB_GETBUTTONINFO, (uint)nmToolBar.idNew, ref buttonInfo) >= 0)
                   {
-                    if ((lParamResib.fsStyle & (int)Win32.TBSTYLE.BTNS_DROPDOWN) == (int)Win32.TBSTYLE.BTNS_DROPDOWN
-                      || (lParamResib.fsStyle & (int)Win32.TBSTYLE.BTNS_WHOLEDROPDOWN) == (int)Win32.TBSTYLE.BTNS_WHOLEDROPDOWN)
+                    if ((buttonInfo.fsStyle & (int)Win32.TBSTYLE.BTNS_DROPDOWN) == (int)Win32.TBSTYLE.BTNS_DROPDOWN
+                      || (buttonInfo.fsStyle & (int)Win32.TBSTYLE.BTNS_WHOLEDROPDOWN) == (int)Win32.TBSTYLE.BTNS_WHOLEDROPDOWN)
                     {
                       enableTracking = false;
 
@@ -1591,9 +1591,9 @@ internal class MainThreadWindows : IDisposable
                                       int commandId = -1;
                                       Win32.TBBUTTON button = new Win32.TBBUTTON();
                                       int buttonCount = Win32.SendMessage(nmHdr.hwndFrom, Win32.TB_BUTTONCOUNT, 0, 0);
-                                      Win32.NMTOOLBAR nmtoobar = (Win32.NMTOOLBAR)Marshal.PtrToStructure((IntPtr)lParam, typeof(Win32.NMTOOLBAR));
+                                      Win32.NMTOOLBAR nmToolBar = (Win32.NMTOOLBAR)Marshal.PtrToStructure((IntPtr)lParam, typeof(Win32.NMTOOLBAR));
 
-                                      int index = nmtoobar.iItem;
+                                      int index = nmToolBar.iItem;
                                       if (index >= 0 && index < buttonCount)
                                       {
                                         // While the dialog is open, the requested index is
@@ -1614,9 +1614,9 @@ internal class MainThreadWindows : IDisposable
                                             {
                                               ADXIECommandInfo commandInfo = (ADXIECommandInfo)CommandsInfo[commandId];
 
-                                              nmtoobar.tbButton = commandInfo.btn;
-                                              nmtoobar = SetDisplayText(nmtoobar);
-                                              Marshal.StructureToPtr(nmtoobar, (IntPtr)lParam, true);
+                                              nmToolBar.tbButton = commandInfo.btn;
+                                              nmToolBar = SetDisplayText(nmToolBar);
+                                              Marshal.StructureToPtr(nmToolBar, (IntPtr)lParam, true);
                                               return 1;
                                             }
                                           }
@@ -1629,9 +1629,9 @@ internal class MainThreadWindows : IDisposable
                                             {
                                               ADXIECommandInfo commandInfo = (ADXIECommandInfo)CommandsInfo[button.idCommand];
 
-                                              nmtoobar.tbButton = commandInfo.btn;
-                                              nmtoobar = SetDisplayText(nmtoobar);
-                                              Marshal.StructureToPtr(nmtoobar, (IntPtr)lParam, true);
+                                              nmToolBar.tbButton = commandInfo.btn;
+                                              nmToolBar = SetDisplayText(nmToolBar);
+                                              Marshal.StructureToPtr(nmToolBar, (IntPtr)lParam, true);
                                               return 1;
                                             }
                                           }
@@ -1670,9 +1670,9 @@ internal class MainThreadWindows : IDisposable
                                               {
                                                 ADXIECommandInfo commandInfo = (ADXIECommandInfo)CommandsInfo[commandId];
 
-                                                nmtoobar.tbButton = commandInfo.btn;
-                                                nmtoobar = SetDisplayText(nmtoobar);
-                                                Marshal.StructureToPtr(nmtoobar, (IntPtr)lParam, true);
+                                                nmToolBar.tbButton = commandInfo.btn;
+                                                nmToolBar = SetDisplayText(nmToolBar);
+                                                Marshal.StructureToPtr(nmToolBar, (IntPtr)lParam, true);
                                                 // The handed-out command is recorded under the
                                                 // requested index so later lookups for that index
                                                 // resolve to it.
@@ -1713,9 +1713,9 @@ internal class MainThreadWindows : IDisposable
                                             commandId = (int)this.originalPosition[index];
                                             ADXIECommandInfo commandInfo = (ADXIECommandInfo)CommandsInfo[commandId];
 
-                                            nmtoobar.tbButton = commandInfo.btn;
-                                            nmtoobar = SetDisplayText(nmtoobar);
-                                            Marshal.StructureToPtr(nmtoobar, (IntPtr)lParam, true);
+                                            nmToolBar.tbButton = commandInfo.btn;
+                                            nmToolBar = SetDisplayText(nmToolBar);
+                                            Marshal.StructureToPtr(nmToolBar, (IntPtr)lParam, true);
                                             result = 1;
                                           }
                                           return result;
@@ -1764,8 +1764,8 @@ internal class MainThreadWindows : IDisposable
       int res = 1;
       lock(CurrentInstance)
       {
-        int lpCookiePtr = Marshal.ReadInt32((IntPtr)lParam);
-        if(this.domainID == lpCookiePtr)
+        int cookie = Marshal.ReadInt32((IntPtr)lParam);
+        if(this.domainID == cookie)
         {
           if(this.hwndQuickTabs != IntPtr.Zero && wParam != 0)
           {
@@ -1805,8 +1805,8 @@ internal class MainThreadWindows : IDisposable
             catch{}
           }
 
-          int hwnd1 = Marshal.ReadInt32((IntPtr)(lParam + 4));
-          return Win32.PostMessage((IntPtr)hwnd1, Win32.WM_ADWATCHECKQUICKTAB, (IntPtr)wParam, (IntPtr)res);
+          int nativeHandle = Marshal.ReadInt32((IntPtr)(lParam + 4));
+          return Win32.PostMessage((IntPtr)nativeHandle, Win32.WM_ADWATCHECKQUICKTAB, (IntPtr)wParam, (IntPtr)res);
         }
       }
     }
@@ -1817,9 +1817,9 @@ internal class MainThreadWindows : IDisposable
 
 				lock(CurrentInstance)
 				{
-					int lpCookiePtr = Marshal.ReadInt32((IntPtr)lParam);
+					int cookie = Marshal.ReadInt32((IntPtr)lParam);
 
-					if(this.domainID == lpCookiePtr)
+					if(this.domainID == cookie)
 					{
 						if(this.hwndQuickTabs != IntPtr.Zero && wParam != 0)
 						{
@@ -1871,8 +1871,8 @@ internal class MainThreadWindows : IDisposable
 							catch{}
 						}
 
-						int hwnd1 = Marshal.ReadInt32((IntPtr)(lParam + 4));
-						return Win32.PostMessage((IntPtr)hwnd1, Win32.WM_ADWATCHECKQUICKTABFOCUS, (IntPtr)wParam, (IntPtr)res);
+						int nativeHandle = Marshal.ReadInt32((IntPtr)(lParam + 4));
+						return Win32.PostMessage((IntPtr)nativeHandle, Win32.WM_ADWATCHECKQUICKTABFOCUS, (IntPtr)wParam, (IntPtr)res);
 					}
 				}
 			}
@@ -1883,8 +1883,8 @@ internal class MainThreadWindows : IDisposable
 
           lock(CurrentInstance)
           {
-            int lpCookiePtr = Marshal.ReadInt32((IntPtr)lParam);
-            if(this.domainID == lpCookiePtr)
+            int cookie = Marshal.ReadInt32((IntPtr)lParam);
+            if(this.domainID == cookie)
             {
               if(this.hwndQuickTabs != IntPtr.Zero && wParam != 0)
               {
@@ -1933,8 +1933,8 @@ internal class MainThreadWindows : IDisposable
                 catch{}
               }
 
-              int hwnd1 = Marshal.ReadInt32((IntPtr)(lParam + 4));
-              return Win32.PostMessage((IntPtr)hwnd1, Win32.WM_ADWATQUICKTABFOCUS, (IntPtr)wParam, (IntPtr)res);
+              int nativeHandle = Marshal.ReadInt32((IntPtr)(lParam + 4));
+              return Win32.PostMessage((IntPtr)nativeHandle, Win32.WM_ADWATQUICKTABFOCUS, (IntPtr)wParam, (IntPtr)res);
             }
           }
         }
@@ -1943,23 +1943,23 @@ internal class MainThreadWindows : IDisposable
           {
             lock(CurrentInstance)
             {
-              int lpCookiePtr = Marshal.ReadInt32((IntPtr)lParam);
-              if(this.domainID == lpCookiePtr)
+              int cookie = Marshal.ReadInt32((IntPtr)lParam);
+              if(this.domainID == cookie)
               {
                 if(this.hwndQuickTabs != IntPtr.Zero)
                 {
-                  IAccessible quickCloseTabs = null;
+                  IAccessible quickTabs = null;
 
                   if(this.hwndQuickTabs != IntPtr.Zero)
                   {
                     try
                     {
-                      Win32.AccessibleObjectFromWindow(this.hwndQuickTabs, Win32.OBJID_CLIENT, ref ExplorerGUIDs.IID_IAccessible, ref quickCloseTabs);
-                      if(quickCloseTabs != null)
+                      Win32.AccessibleObjectFromWindow(this.hwndQuickTabs, Win32.OBJID_CLIENT, ref ExplorerGUIDs.IID_IAccessible, ref quickTabs);
+                      if(quickTabs != null)
                       {
-                        int childrenCount = quickCloseTabs.accChildCount;
+                        int childrenCount = quickTabs.accChildCount;
                         Object[] varChildren = new Object[childrenCount];
-                        Win32.AccessibleChildren(quickCloseTabs, 0 , childrenCount, varChildren, out childrenCount);
+                        Win32.AccessibleChildren(quickTabs, 0 , childrenCount, varChildren, out childrenCount);
                         // Only the first page tab's default action is invoked.
                         foreach (Accessibility.IAccessible varChild in varChildren)
                         {
@@ -1987,8 +1987,8 @@ internal class MainThreadWindows : IDisposable
             {
               lock(CurrentInstance)
               {
-                int lpCookiePtr = Marshal.ReadInt32((IntPtr)lParam);
-                if(this.domainID == lpCookiePtr)
+                int cookie = Marshal.ReadInt32((IntPtr)lParam);
+                if(this.domainID == cookie)
                 {
                   if(this.hwndQuickTabs != IntPtr.Zero)
                   {
@@ -2027,8 +2027,8 @@ internal class MainThreadWindows : IDisposable
             {
               lock(CurrentInstance)
               {
-                int lpCookiePtr = Marshal.ReadInt32((IntPtr)lParam);
-                if(this.domainID == lpCookiePtr)
+                int cookie = Marshal.ReadInt32((IntPtr)lParam);
+                if(this.domainID == cookie)
                 {
                   if(this.hwndQuickTabs != IntPtr.Zero)
                     this.ExecuteQuickTabsButton(hwnd, true);
@@ -2041,8 +2041,8 @@ internal class MainThreadWindows : IDisposable
             {
               lock(CurrentInstance)
               {
-                int lpCookiePtr = Marshal.ReadInt32((IntPtr)lParam);
-                if(this.domainID == lpCookiePtr)
+                int cookie = Marshal.ReadInt32((IntPtr)lParam);
+                if(this.domainID == cookie)
                 {
                   IntPtr hwndQuickTabsClient = IntPtr.Zero;
 
@@ -2095,8 +2095,8 @@ internal class MainThreadWindows : IDisposable
               {
                 lock (CurrentInstance)
                 {
-                  int lpCookiePtr = Marshal.ReadInt32((IntPtr)lParam);
-                  if (this.domainID == lpCookiePtr)
+                  int cookie = Marshal.ReadInt32((IntPtr)lParam);
+                  if (this.domainID == cookie)
                   {
                     IntPtr hwndQuickTabsClient = IntPtr.Zero;
                     if (hwndQuickTabs == IntPtr.Zero)
