@@ -349,11 +349,11 @@ namespace ObroVik.IE
         {
           this.GetThemePartSize(this.hTheme, IntPtr.Zero, 11 /*MP_POPUPCHECK*/, 0, IntPtr.Zero, TS_TRUE, ref this.sizePopupCheck);
           this.GetThemePartSize(this.hTheme, IntPtr.Zero, 15 /*MP_POPUPSEPARATOR*/, 0, IntPtr.Zero, TS_TRUE, ref this.sizePopupSeparator);
-          this.GetThemeInt(this.hTheme, COLOR_HIGHLIGHTTEXT, 0, 2403 /*TMT_BORDERSIZE*/, ref this.iPopupBorderSize);
+          this.GetThemeInt(this.hTheme, 14 /*MP_POPUPITEM*/, 0, 2403 /*TMT_BORDERSIZE*/, ref this.iPopupBorderSize);
           this.GetThemeInt(this.hTheme, 9 /*MP_POPUPBACKGROUND*/, 0, 2403 /*TMT_BORDERSIZE*/, ref this.iPopupBgBorderSize);
           this.GetThemeMargins(this.hTheme, IntPtr.Zero, 11 /*MP_POPUPCHECK*/, 0, 3602 /*TMT_CONTENTMARGINS*/, IntPtr.Zero, ref this.marPopupCheck);
           this.GetThemeMargins(this.hTheme, IntPtr.Zero, 12 /*MP_POPUPCHECKBACKGROUND*/, 0, 3602 /*TMT_CONTENTMARGINS*/, IntPtr.Zero, ref this.marPopupCheckBackground);
-          this.GetThemeMargins(this.hTheme, IntPtr.Zero, COLOR_HIGHLIGHTTEXT /*MP_POPUPITEM*/, 0, 3602 /*TMT_CONTENTMARGINS*/, IntPtr.Zero, ref this.marPopupItem);
+          this.GetThemeMargins(this.hTheme, IntPtr.Zero, 14 /*MP_POPUPITEM*/, 0, 3602 /*TMT_CONTENTMARGINS*/, IntPtr.Zero, ref this.marPopupItem);
         }
       }
       else
@@ -586,7 +586,7 @@ namespace ObroVik.IE
               {
                 string lbl = item.Text + item.ShortcutText;
                 this.GetThemeTextExtent(this.hTheme,
-                  dc, COLOR_HIGHLIGHTTEXT, 0,
+                  dc, 14 /*MP_POPUPITEM*/, 0,
                   lbl, (uint)lbl.Length,
                   Win32.DT_SINGLELINE, IntPtr.Zero,
                   ref tRect);
@@ -594,7 +594,7 @@ namespace ObroVik.IE
               else
               {
                 this.GetThemeTextExtent(this.hTheme,
-                  dc, COLOR_HIGHLIGHTTEXT, 0,
+                  dc, 14 /*MP_POPUPITEM*/, 0,
                   item.Text, (uint)item.Text.Length,
                   Win32.DT_SINGLELINE, IntPtr.Zero,
                   ref tRect);
@@ -907,7 +907,7 @@ namespace ObroVik.IE
            * behind to be drawn to properly display the menu
            * under transparency and just afterward the useful
            * work of drawing the real menu. */
-          if (this.IsThemeBackgroundPartiallyTransparent(this.hTheme, COLOR_HIGHLIGHTTEXT /*MP_POPUPITEM*/, (int)iStateId) == true)
+          if (this.IsThemeBackgroundPartiallyTransparent(this.hTheme, 14 /*MP_POPUPITEM*/, (int)iStateId) == true)
           {
             this.DrawThemeBackground(this.hTheme, drwData.hDC, 9 /*MP_POPUPBACKGROUND*/, 0, ref drwData.rcItem, IntPtr.Zero);
           }
@@ -919,17 +919,17 @@ namespace ObroVik.IE
           }
           else
           {
-            this.DrawThemeBackground(this.hTheme, drwData.hDC, COLOR_HIGHLIGHTTEXT /*MP_POPUPITEM*/, (int)iStateId, ref di.rcSelection, IntPtr.Zero);
+            this.DrawThemeBackground(this.hTheme, drwData.hDC, 14 /*MP_POPUPITEM*/, (int)iStateId, ref di.rcSelection, IntPtr.Zero);
             if (item.IsChecked == true)
             {
               this.DrawThemeBackground(this.hTheme, drwData.hDC, 12 /*MP_POPUPCHECKBACKGROUND*/, (int)this.ToCheckBackgroundStateId(iStateId), ref di.rcCheckBackground, IntPtr.Zero);
               this.DrawThemeBackground(this.hTheme, drwData.hDC, 11 /*MP_POPUPCHECK*/, (int)this.ToCheckStateId(item, iStateId), ref di.rgrcPopupCheckSize, IntPtr.Zero);
             }
-            this.DrawThemeText(this.hTheme, drwData.hDC, COLOR_HIGHLIGHTTEXT /*MP_POPUPITEM*/, (int)iStateId,
+            this.DrawThemeText(this.hTheme, drwData.hDC, 14 /*MP_POPUPITEM*/, (int)iStateId,
               item.Text, item.Text.Length, (Win32.DT_SINGLELINE | Win32.DT_LEFT | Win32.DT_VCENTER), 0, ref di.rgrcPopupTextSize);
             if (item.HaveShortcut)
             {
-              this.DrawThemeText(this.hTheme, drwData.hDC, COLOR_HIGHLIGHTTEXT /*MP_POPUPITEM*/, (int)iStateId,
+              this.DrawThemeText(this.hTheme, drwData.hDC, 14 /*MP_POPUPITEM*/, (int)iStateId,
                 item.ShortcutText, item.ShortcutText.Length, (Win32.DT_SINGLELINE | Win32.DT_RIGHT | Win32.DT_VCENTER), 0, ref di.rgrcPopupShortcutSize);
             }
           }
