@@ -79,7 +79,7 @@ Public NotInheritable Class EasyTHIXTests
         Assert.Contains("<a href=""" & userDir & "\etgs1.html"" target=""_blank"">Slideshow for this page</a>", gallery)
         Dim slideshow As String = Page("etgs1.html")
         Assert.Contains("img120.src = ""http\u003a\u002f\u002fmembers\u002eeasynews\u002ecom\u002fnews\u002f120\u002fpic120\u002ejpg""", slideshow)
-        Assert.Contains("if (num==120)", slideshow)
+        Assert.Contains("if (num>120)", slideshow)
         Assert.DoesNotContain("img121", slideshow)
     End Sub
 
@@ -93,7 +93,7 @@ Public NotInheritable Class EasyTHIXTests
         Assert.Contains("<a href=""" & userDir & "\etg1.html"">PREVIOUS PAGE</a>", second)
         Assert.Equal(50, Count(second, "<img src="))
         Assert.Contains("pic501.jpg", second)
-        Assert.Contains("if (num==500)", Page("etgs1.html"))
+        Assert.Contains("if (num>500)", Page("etgs1.html"))
         Assert.Contains("ONLY THE SLIDESHOW ON PAGE 1 (ONE) WILL WORK IN THIS TRIAL", Page("etgs2.html"))
         Assert.False(File.Exists(userDir & "/etg3.html"))
     End Sub
@@ -138,6 +138,15 @@ Public NotInheritable Class EasyTHIXTests
         RunCommand()
         Assert.Empty(errors)
         Assert.False(File.Exists(userDir & "/etg1.html"))
+    End Sub
+
+    <Fact>
+    Public Sub WithoutJpgLinksNoGalleryIsOpenedAndTheWaitFormCloses()
+        Open("easynews.com", 0)
+        RunCommand()
+        Assert.Empty(errors)
+        Assert.False(File.Exists(userDir & "/etg1.html"))
+        Assert.Empty(Application.OpenForms.OfType(Of EasyTHIX.WaitForm)())
     End Sub
 
     ''' <summary>Answers message boxes and keeps their texts.</summary>

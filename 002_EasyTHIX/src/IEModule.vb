@@ -371,7 +371,7 @@ Public Class IEModule
                 PageGallery.WriteLine("function slideshowup()")
                 PageGallery.WriteLine("{")
                 PageGallery.WriteLine("num=num+1")
-                PageGallery.WriteLine("if (num==" & ImagesThisPage.ToString & ")")
+                PageGallery.WriteLine("if (num>" & ImagesThisPage.ToString & ")")
                 PageGallery.WriteLine("{num=1}")
                 ' Builds the name "img" + num and reads its src.
                 PageGallery.WriteLine("document.mypic.src=eval(" & Chr(34) & "img" & Chr(34) & "+num+" & Chr(34) & ".src" & Chr(34) & ")")
@@ -401,7 +401,7 @@ Public Class IEModule
             End If
         Next PageCounter
         ' Process.Start on a file path opens it with the program associated with .html files.
-        System.Diagnostics.Process.Start(UserDir & "\etg1.html")
+        If NumPages > 0 Then System.Diagnostics.Process.Start(UserDir & "\etg1.html")
         WaitForm.Close()
     End Sub
 
