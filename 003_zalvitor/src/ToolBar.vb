@@ -1037,6 +1037,10 @@ Partial Public Class ToolBar
     ''' Logs in only when status isn't already 1.
     ''' </summary>
     Private Sub loginMe()
+        If Me.InvokeRequired Then
+            Me.Invoke(New MethodInvoker(AddressOf Me.loginMe))
+            Return
+        End If
         Dim proxy As New proxy
 
         If (security.getStatus() <> 1) Then
@@ -1104,6 +1108,10 @@ Partial Public Class ToolBar
     End Sub
 
     Private Sub logoutMe()
+        If Me.InvokeRequired Then
+            Me.Invoke(New MethodInvoker(AddressOf Me.logoutMe))
+            Return
+        End If
         Dim proxy As New proxy
 
         Dim s As Integer = security.getStatus()

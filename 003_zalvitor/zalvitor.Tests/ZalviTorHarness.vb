@@ -65,8 +65,9 @@ End Class
 
 ''' <summary>
 ''' The toolbar as the framework shows it: the browser stand-in's site goes to the module and then,
-''' on the same thread, to the toolbar, and ShowDW(True) raises OnBeforeShow. The add-on's registry
-''' key starts empty, and the favourites file is kept in a temp folder instead of beside the runner.
+''' on the same thread, to the toolbar, IE takes the toolbar's window, and ShowDW(True) raises
+''' OnBeforeShow. The add-on's registry key starts empty, and the favourites file is kept in a temp
+''' folder instead of beside the runner.
 ''' </summary>
 Friend NotInheritable Class ShownToolBar
     Implements IDisposable
@@ -88,6 +89,8 @@ Friend NotInheritable Class ShownToolBar
         Bar = New zalvitor.ToolBar()
         GetType(zalvitor.ToolBar).GetField("toolbarPath", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Bar, Folder)
         DirectCast(Bar, IObjectWithSite).SetSite(site)
+        Dim window As IntPtr
+        DirectCast(Bar, IDeskBand).GetWindow(window)
         DirectCast(Bar, IDeskBand).ShowDW(True)
     End Sub
 

@@ -77,6 +77,8 @@ Public Class ZalviTorTests
     <Fact>
     Public Sub StartWithoutLicenceOpensTheWelcomeAndTheLoginIsRefused()
         Using tb As New ShownToolBar(), boxes As New MessageBoxes()
+            Dim changedOffTheToolbarsThread As Boolean
+            AddHandler tb.Bar.loading.VisibleChanged, Sub() changedOffTheToolbarsThread = changedOffTheToolbarsThread Or tb.Bar.InvokeRequired
             tb.Bar.StartStop.PerformClick()
             Dim welcome As Form = tb.Bar.startDialog
             Assert.Equal("ZalviTor - Start", welcome.Text)
@@ -87,6 +89,7 @@ Public Class ZalviTorTests
             Assert.Equal({"Cannot connect to server or your session has expired."}, boxes.Texts)
             Assert.Equal("Start", tb.Bar.StartStop.Text)
             Assert.True(tb.Bar.StartStop.Enabled)
+            Assert.False(changedOffTheToolbarsThread)
             Assert.Equal(0, zalvitor.security.getStatus())
             Assert.Equal("", zalvitor.security.getSerial())
         End Using
