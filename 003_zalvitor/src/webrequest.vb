@@ -8,7 +8,7 @@ Public Class webrequest
     ''' </summary>
     Public Function checkHeader(ByVal page As String) As Boolean
         Dim httpReq As HttpWebRequest
-        Dim httpRes As HttpWebResponse
+        Dim httpRes As HttpWebResponse = Nothing
         Dim result As Boolean = False
         Try
 
@@ -21,7 +21,15 @@ Public Class webrequest
             End If
 
         Catch ex As Exception
+            Dim webEx As WebException = TryCast(ex, WebException)
+            If webEx IsNot Nothing AndAlso webEx.Response IsNot Nothing Then
+                webEx.Response.Close()
+            End If
             result = False
+        Finally
+            If httpRes IsNot Nothing Then
+                httpRes.Close()
+            End If
         End Try
         Return result
     End Function
