@@ -57,16 +57,16 @@ namespace ObroVik.IE
                     case "okCancelTableLayoutPanel" :
                         System.Windows.Forms.TableLayoutControlCollection tab = ctrl.Controls as System.Windows.Forms.TableLayoutControlCollection;
                         int width = ctrl.Width;
-                        System.Windows.Forms.Control btn1 = ctrl.Controls[0];
-                        System.Windows.Forms.Control btn2 = ctrl.Controls[1];
-                        btn1.Text = "Close";
-                        btn2.Visible = false;
+                        System.Windows.Forms.Control okButton = ctrl.Controls[0];
+                        System.Windows.Forms.Control cancelButton = ctrl.Controls[1];
+                        okButton.Text = "Close";
+                        cancelButton.Visible = false;
                         // Swaps the two buttons' cells so the renamed Close button sits where
                         // Cancel was and the hidden one takes the first cell.
-                        tab.Remove(btn1);
-                        tab.Remove(btn2);
-                        tab.Add(btn1,1,0);
-                        tab.Add(btn2,0,0);
+                        tab.Remove(okButton);
+                        tab.Remove(cancelButton);
+                        tab.Add(okButton,1,0);
+                        tab.Add(cancelButton,0,0);
                         // Restores the width recorded before the swap.
                         ctrl.Width= width;
                         break;

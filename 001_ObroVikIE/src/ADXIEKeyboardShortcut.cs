@@ -103,27 +103,27 @@ namespace ObroVik.IE
 					if (this.shortcutText != String.Empty)
 					{
 						int index;
-						string str1 = String.Empty;
+						string shortcut = String.Empty;
 						// Only the first occurrence of each modifier word is removed. A second
 						// "ctrl" stays in the text, and its letters end up in the key part.
 						index = Globals.IndexOfOBDELIXString(this.shortcutText, "CTRL");
 						if (index >= 0)
 						{
-							str1 += "Ctrl+";
+							shortcut += "Ctrl+";
 							this.shortcutText = this.shortcutText.Remove(index, 4);
 						}
 
 						index = Globals.IndexOfOBDELIXString(this.shortcutText, "SHIFT");
 						if (index >= 0)
 						{
-							str1 += "Shift+";
+							shortcut += "Shift+";
 							this.shortcutText = this.shortcutText.Remove(index, 5);
 						}
 
 						index = Globals.IndexOfOBDELIXString(this.shortcutText, "ALT");
 						if (index >= 0)
 						{
-							str1 += "Alt+";
+							shortcut += "Alt+";
 							this.shortcutText = this.shortcutText.Remove(index, 3);
 						}
 
@@ -134,10 +134,10 @@ namespace ObroVik.IE
 						{
 							if (char.IsLetterOrDigit(this.shortcutText[i]))
 							{
-								str1 += this.shortcutText[i];
+								shortcut += this.shortcutText[i];
 							}
 						}
-						this.shortcutText = str1;
+						this.shortcutText = shortcut;
 					}
 				}
 				else

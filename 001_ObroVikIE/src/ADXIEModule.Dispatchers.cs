@@ -551,60 +551,60 @@ namespace ObroVik.IE
 						// in, only the fields named in dwMask are filled, and then it is copied
 						// back at the end. Without that write-back none of the changes reach the
 						// browser.
-						DESKBANDINFO info1 = (DESKBANDINFO)Marshal.PtrToStructure((IntPtr)lpInfo, typeof(DESKBANDINFO));
-						if ((info1.dwMask & DBIM.TITLE) == DBIM.TITLE)
+						DESKBANDINFO info = (DESKBANDINFO)Marshal.PtrToStructure((IntPtr)lpInfo, typeof(DESKBANDINFO));
+						if ((info.dwMask & DBIM.TITLE) == DBIM.TITLE)
 						{
-							info1.wszTitle = cmdBar.MenuText;
+							info.wszTitle = cmdBar.MenuText;
 						}						
-						if ((info1.dwMask & DBIM.ACTUAL) == DBIM.ACTUAL)
+						if ((info.dwMask & DBIM.ACTUAL) == DBIM.ACTUAL)
 						{
-							info1.ptActual.Y = cmdBar.Height;
+							info.ptActual.Y = cmdBar.Height;
 						}						
-						if ((info1.dwMask & DBIM.MAXSIZE) == DBIM.MAXSIZE)
+						if ((info.dwMask & DBIM.MAXSIZE) == DBIM.MAXSIZE)
 						{
 							// A maximum width of -1 lets the band grow without limit; the height
 							// always follows the bar.
-							info1.ptMaxSize.X = -1;
-							info1.ptMaxSize.Y = cmdBar.Height;
+							info.ptMaxSize.X = -1;
+							info.ptMaxSize.Y = cmdBar.Height;
 						}						
-						if ((info1.dwMask & DBIM.MINSIZE) == DBIM.MINSIZE)
+						if ((info.dwMask & DBIM.MINSIZE) == DBIM.MINSIZE)
 						{
 							// The band never shrinks below 22 pixels wide.
-							info1.ptMinSize.X = 22;
-							info1.ptMinSize.Y = cmdBar.Height;
+							info.ptMinSize.X = 22;
+							info.ptMinSize.Y = cmdBar.Height;
 						}						
 
-						if ((info1.dwMask & DBIM.INTEGRAL) == DBIM.INTEGRAL)
+						if ((info.dwMask & DBIM.INTEGRAL) == DBIM.INTEGRAL)
 						{
-							info1.ptIntegral.X = 1;
-							info1.ptIntegral.Y = 1;
+							info.ptIntegral.X = 1;
+							info.ptIntegral.Y = 1;
 						}					
 
-						if ((info1.dwMask & DBIM.MODEFLAGS) == DBIM.MODEFLAGS)
+						if ((info.dwMask & DBIM.MODEFLAGS) == DBIM.MODEFLAGS)
 						{
 							// This assignment replaces any mode flags already present. The break
 							// and gripper flags below are OR-ed in afterwards, even when MODEFLAGS
 							// was not requested.
-							info1.dwModeFlags = DBIMF.DBIMF_USECHEVRON;
+							info.dwModeFlags = DBIMF.DBIMF_USECHEVRON;
 						}
 
-						if ((info1.dwMask & DBIM.BKCOLOR) == DBIM.BKCOLOR)
+						if ((info.dwMask & DBIM.BKCOLOR) == DBIM.BKCOLOR)
 						{
 							// The BKCOLOR bit is cleared so the host keeps its own background
 							// instead of reading crBkgnd.
-							info1.dwMask = info1.dwMask & (~DBIM.BKCOLOR);
+							info.dwMask = info.dwMask & (~DBIM.BKCOLOR);
 						}
 
 						if (cmdBar.Position == ADXIEToolBarPosition.tbpNewRow)
 						{
-							info1.dwModeFlags |= DBIMF.DBIMF_BREAK;
+							info.dwModeFlags |= DBIMF.DBIMF_BREAK;
 						}
 						if (cmdBar.NoGripper)
 						{
-							info1.dwModeFlags |= DBIMF.DBIMF_NOGRIPPER;
+							info.dwModeFlags |= DBIMF.DBIMF_NOGRIPPER;
 						}
 
-						Marshal.StructureToPtr(info1, (IntPtr)lpInfo, false);
+						Marshal.StructureToPtr(info, (IntPtr)lpInfo, false);
 					}
 				}
 			}

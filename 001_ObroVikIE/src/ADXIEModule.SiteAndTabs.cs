@@ -774,11 +774,11 @@ namespace ObroVik.IE
 													{
 														ADXIECommandBar cmd = comp as ADXIECommandBar;
 														this.cmbByTag[cmd.CommandBarTag] = cmd;
-														ADXIECommandBar cmd1 = m.FindCommandBarByTag(cmd.CommandBarTag);
-														if(cmd1 != null)
+														ADXIECommandBar oldBar = m.FindCommandBarByTag(cmd.CommandBarTag);
+														if(oldBar != null)
 														{
 															cmd.IEModule = this;
-															cmd.SetHandle(cmd1.Handle.ToInt32(), cmd1.PDisp);
+															cmd.SetHandle(oldBar.Handle.ToInt32(), oldBar.PDisp);
 															for(int i = 0; i < cmd.Controls.Count; i++)
 															{
 																ADXIECommandBarControl ct = cmd.Controls[i];
@@ -786,7 +786,7 @@ namespace ObroVik.IE
 																// Controls are paired by position. The i-th control
 																// of the new bar takes the Id of the i-th control of
 																// the old bar.
-																ct.SetId(cmd1.PDisp, cmd1.Controls[i].Id, cmd);
+																ct.SetId(oldBar.PDisp, oldBar.Controls[i].Id, cmd);
 																if(ct is ADXIECommandBarAdvancedControl)
 																{
 																	ADXIECommandBarAdvancedControl ctrl = ct as ADXIECommandBarAdvancedControl;

@@ -1613,25 +1613,25 @@ namespace ObroVik.IE
     /// </summary>
     private short GetDefaultId()
     {
-      short key1 = 0;
-      short key2 = 0;
+      short guidToken = 0;
+      short tokenSum = 0;
 
       byte[] token = this.module.GetType().Assembly.GetName().GetPublicKeyToken();
       if (token != null)
         for (int i = 0; i < token.Length; i++)
         {
-          key2 = (short)(key2 + token[i] * (i + 1));
+          tokenSum = (short)(tokenSum + token[i] * (i + 1));
         }
       byte[] bytes = this.module.GetType().GUID.ToByteArray();
       for (int i = 0; i < bytes.Length; i++)
       {
-        key1 = (short)(key1 + bytes[i] * (i + 1));
+        guidToken = (short)(guidToken + bytes[i] * (i + 1));
       }
       // The two sums are combined only while the total leaves 100 ids of headroom below
       // short.MaxValue. Otherwise the token sum alone is used.
-      if(key2 + key1 + 100 <= short.MaxValue)
-        key2 = (short)(key2 + key1);
-      return key2;
+      if(tokenSum + guidToken + 100 <= short.MaxValue)
+        tokenSum = (short)(tokenSum + guidToken);
+      return tokenSum;
     }
 
     private int GetDefaultPosition(IntPtr hmenu)
