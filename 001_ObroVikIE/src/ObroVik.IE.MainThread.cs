@@ -232,8 +232,26 @@ internal class MainThreadWindows : IDisposable
   /// <include file='CodeDoc/ObroVik.IE.MainThreadWindows.xml' path='CodeDoc/method[@name="MainThreadWindows.DisconnectContext"]/*' />
   public void DisconnectContext()
   {
-    // The GCHandles are released, so the delegates can be collected. After this the windows must
-    // no longer call them, which means their original procedures have to be restored first.
+    // The GCHandles are released, so the delegates can be collected. The hooks are removed and the
+    // original window procedures restored first, so nothing calls the delegates after this.
+    if(currentWndHook != 0)
+      Win32.UnhookWindowsHookEx(currentWndHook);
+
+    if(keyboardHook != 0)
+      Win32.UnhookWindowsHookEx(keyboardHook);
+
+    if(oldParentWndProc != IntPtr.Zero)
+      Disconnect();
+
+    if(oldTabBandWndProc != IntPtr.Zero)
+      Win32.SetWindowLong(this.hwndTabBand, Win32.GWL_WNDPROC, oldTabBandWndProc);
+
+    if(oldCommandsWndProc != IntPtr.Zero)
+      Win32.SetWindowLong(this.hwndCommands, Win32.GWL_WNDPROC, oldCommandsWndProc);
+
+    if(oldCommandsParentWndProc != IntPtr.Zero)
+      Win32.SetWindowLong(this.hwndParentCommands, Win32.GWL_WNDPROC, oldCommandsParentWndProc);
+
     if(newParentWndProcHandle.IsAllocated)
       newParentWndProcHandle.Free();
 
@@ -794,7 +812,7 @@ internal class MainThreadWindows : IDisposable
                     if(setEnabled)
                       state |= (int)Win32.TBSTATE.TBSTATE_ENABLED;
                     else
-                      state ^= (int)Win32.TBSTATE.TBSTATE_ENABLED;
+                      state &= ~(int)Win32.TBSTATE.TBSTATE_ENABLED;
 
                     if (Win32.SendMessage(hwnd, Win32.TB_SETSTATE, command, Win32.MakeLong(state, 0)) == 1)
                     {
@@ -833,7 +851,7 @@ internal class MainThreadWindows : IDisposable
                         if(setChecked)
                           state |= (int)Win32.TBSTATE.TBSTATE_PRESSED;
                         else
-                          state ^= (int)Win32.TBSTATE.TBSTATE_PRESSED;
+                          state &= ~(int)Win32.TBSTATE.TBSTATE_PRESSED;
 
                         if (Win32.SendMessage(hwnd, Win32.TB_SETSTATE, command, Win32.MakeLong(state, 0)) == 1)
                         {
@@ -865,12 +883,12 @@ internal class MainThreadWindows : IDisposable
                       if(CommandsInfo.Contains(command))
                       {
                         ADXIECommandInfo commandInfo = (ADXIECommandInfo)CommandsInfo[command];
-                        bool setHidden = wParam == 1 ? true : false;
+                        bool setVisible = wParam == 1 ? true : false;
                         int state = Win32.SendMessage(hwnd, Win32.TB_GETSTATE, command, 0);
                         if(state != -1)
                         {
-                          if(setHidden)
-                            state ^= (int)Win32.TBSTATE.TBSTATE_HIDDEN;
+                          if(setVisible)
+                            state &= ~(int)Win32.TBSTATE.TBSTATE_HIDDEN;
                           else
                             state |= (int)Win32.TBSTATE.TBSTATE_HIDDEN;
 
@@ -948,7 +966,7 @@ internal class MainThreadWindows : IDisposable
                               if (showText)
                                 tbStyle |= (byte)Win32.TBSTYLE.BTNS_SHOWTEXT;
                               else
-                                tbStyle ^= (byte)Win32.TBSTYLE.BTNS_SHOWTEXT;
+                                tbStyle = (byte)(tbStyle & ~(int)Win32.TBSTYLE.BTNS_SHOWTEXT);
                               buttonInfo.fsStyle = tbStyle;
                               if (Win32.SendMessage(hwnd, Win32.TB_SETBUTTONINFO, (uint)command, ref buttonInfo) != 0)
                               {
@@ -1740,13 +1758,13 @@ internal class MainThreadWindows : IDisposable
       // The toolbar gets its own HGlobal copy of the caption, so the iString inside CommandsInfo
       // is never shared with it.
       toolbar.tbButton.iString = Marshal.StringToHGlobalAuto(text).ToInt32();
-      // The length is in bytes of UTF-16, capped at cchText characters. For example, "Print" with
-      // cchText 80 copies 10 bytes and writes the terminator at byte 10. The terminator lands one
-      // character past a buffer whose full cchText is used.
-      if (text.Length <= toolbar.cchText)
+      // The length is in bytes of UTF-16, capped at cchText - 1 characters so the terminator
+      // stays inside the buffer. For example, "Print" with cchText 80 copies 10 bytes and writes
+      // the terminator at byte 10; with cchText 5 it copies "Prin".
+      if (text.Length < toolbar.cchText)
         textLength = text.Length * 2;
       else
-        textLength = toolbar.cchText * 2;
+        textLength = (toolbar.cchText - 1) * 2;
 
       byte[] bText = Encoding.Unicode.GetBytes(text);
 
@@ -2137,7 +2155,7 @@ internal class MainThreadWindows : IDisposable
                           {
                             // The view was opened only to obtain its window. If it is visible,
                             // pressing the button again toggles it back.
-                            if (Win32.IsWindowVisible(this.hwndQuickTabs) == 1)
+                            if (Win32.IsWindowVisible(this.hwndQuickTabs) == 1 && this.accQTabs != null)
                               this.accQTabs.accDoDefaultAction(Win32.VariantSelf);
                             this.qtIterations = 0;
                             return 0;
